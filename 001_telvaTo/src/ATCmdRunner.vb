@@ -5,6 +5,8 @@ Imports System.Windows.Forms
 ''' </summary>
 Public Class ATCmdRunner
 
+    Friend Const PATTERN_COMMAND As String = "^\s*(fcs|fo|typ|ty|stp|wt|msg|ms|vdt|vd|vdc|mkdir|ime|app|mus|rpl|cpy)\s(.*)$"
+
     ''' <summary>
     ''' Lines that match neither pattern throw an exception with no message.
     ''' </summary>
@@ -14,8 +16,8 @@ Public Class ATCmdRunner
             Dim dic = zenviTor.NSUtils.PickoutGroup(scriptCommand, "^\s*(@SUITE)\s*$")
             cmd = dic.GetString("1")
             param = ""
-        ElseIf zenviTor.NSUtils.IsMatchPattern(scriptCommand, "^\s*(fcs|fo|typ|ty|stp|wt|msg|ms|vdt|vd|vdc|mkdir|ime|app|mus|rpl|cpy)\s(.*)$") Then
-            Dim dic = zenviTor.NSUtils.PickoutGroup(scriptCommand, "^\s*(fcs|fo|typ|ty|stp|wt|msg|ms|vdt|vd|vdc|mkdir|ime|app|mus|rpl|cpy)\s(.*)$")
+        ElseIf zenviTor.NSUtils.IsMatchPattern(scriptCommand, PATTERN_COMMAND) Then
+            Dim dic = zenviTor.NSUtils.PickoutGroup(scriptCommand, PATTERN_COMMAND)
             cmd = dic.GetString("1")
             param = dic.GetString("2")
         Else

@@ -448,6 +448,40 @@ Public Class ATDevSupport
     End Function
 
     ''' <summary>
+    ''' Reports what taking over the other environment's copy of one unit (otherEnvRoot\workUnitId,
+    ''' a folder or a single file) would change here: files that are new here or whose content
+    ''' differs. Nothing is written.
+    ''' </summary>
+    Private Shared Function PreImport(destRootPath As String, workUnitId As String, otherEnvRoot As String, workUnitPath As String) As TreeNode
+        Dim wuNode As TreeNode = New TreeNode(workUnitId)
+        Dim otherPath As String = IO.Path.Combine(otherEnvRoot, workUnitId)
+        If Directory.Exists(otherPath) Then
+            Dim otherDi As DirectoryInfo = New DirectoryInfo(otherPath)
+            For Each f As FileInfo In otherDi.GetFiles("*", SearchOption.AllDirectories)
+                AddPreImportNode(wuNode, f, IO.Path.Combine(workUnitPath, GetRName(f, otherDi.FullName)))
+            Next
+        ElseIf File.Exists(otherPath) Then
+            AddPreImportNode(wuNode, New FileInfo(otherPath), workUnitPath)
+        End If
+        Return wuNode
+    End Function
+
+    Private Shared Sub AddPreImportNode(wuNode As TreeNode, otherFile As FileInfo, herePath As String)
+        Dim msg As String
+        If Not File.Exists(herePath) Then
+            msg = "新規のファイルです。"
+        ElseIf Not GetFileHash(otherFile).Equals(GetFileHash(New FileInfo(herePath))) Then
+            msg = "他環境:" & CStr(otherFile.LastWriteTime) & "-" & CStr(otherFile.Length) & "[Byte]"
+        Else
+            Return
+        End If
+        Dim fileNode As TreeNode = New TreeNode(otherFile.Name)
+        fileNode.Nodes.Add(otherFile.FullName)
+        fileNode.Nodes.Add(msg)
+        wuNode.Nodes.Add(fileNode)
+    End Sub
+
+    ''' <summary>
     ''' Snapshot of one unit, with one entry per file. rName is relative to the unit root, or is the
     ''' bare file name for a single-file unit.
     ''' </summary>

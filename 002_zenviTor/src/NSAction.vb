@@ -4,6 +4,12 @@ Partial Public MustInherit Class NSAction
     Public inVo As I_InVo
     Public outVo As I_OutVo
 
+    ' 入力値・出力値の型 (メンバは各アクションが定める)
+    Public Interface I_InVo
+    End Interface
+    Public Interface I_OutVo
+    End Interface
+
     Public MustOverride Function getActionDesc() As String
     Public MustOverride Sub execute()
 

@@ -130,6 +130,15 @@ Public Class NSTest
         Public DateValue As Date
         Public ListValue As List(Of List(Of String))
 
+        Public Sub SetDefaultValues(ByVal str As String)
+            StrValue = str
+            IntValue = 123
+            DateValue = New Date(2012, 7, 5, 11, 55, 1)
+            ListValue = New List(Of List(Of String))
+            ListValue.Add(New List(Of String)(New String() {"a", str}))
+            ListValue.Add(New List(Of String)(New String() {"b"}))
+        End Sub
+
         Public Overrides Function Equals(ByVal obj As Object) As Boolean
             If obj Is Nothing OrElse Not Me.GetType() Is obj.GetType() Then
                 Return False

@@ -161,6 +161,20 @@ Public Class NSUtils
         System.IO.Directory.CreateDirectory(path)
     End Sub
 
+    ' フォルダの中身(ファイルとサブフォルダ)をすべて削除する。フォルダ自体は残す
+    Public Shared Sub ClearDirAll(ByVal path As String)
+        Dim dirInfo As New DirectoryInfo(path)
+        If Not dirInfo.Exists Then
+            Exit Sub
+        End If
+        For Each fileInfo As FileInfo In dirInfo.GetFiles()
+            fileInfo.Delete()
+        Next
+        For Each subDir As DirectoryInfo In dirInfo.GetDirectories()
+            subDir.Delete(True)
+        Next
+    End Sub
+
     '===============================================================================================================
     ' テキストファイル操作
     '===============================================================================================================
