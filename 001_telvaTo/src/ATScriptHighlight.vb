@@ -10,7 +10,7 @@ Friend Class ATScriptHighlight
     ''' <summary>all = True なら全行、False ならキャレットのある行だけを色付けする。</summary>
     Friend Shared Sub Execute(richTextBox As RichTextBox, lineSeparator As String, pathTextBox As TextBox, all As Boolean)
         Dim selStart As Integer = richTextBox.SelectionStart
-        Dim selLength As Integer = richTextBox.SelectionLength
+        Dim selLength As Integer = richTextBox.SelectedText.Length
         Dim lineStart As Integer = 0
         For Each line As String In Split(richTextBox.Text, lineSeparator)
             Dim lineEnd As Integer = lineStart + line.Length

@@ -148,9 +148,10 @@ Public Class ATTxtScrMngr
         Dim r As Integer() = {0, 0}
         Dim headIdx As Integer = _RichTextBoxScript.SelectionStart
         Dim tailIdx As Integer = 0
-        If 0 < _RichTextBoxScript.SelectionLength Then
+        ' SelectedText.Length, as Mono's SelectionLength counts each line break twice.
+        If 0 < _RichTextBoxScript.SelectedText.Length Then
             ' The tail is the last selected character, not the one after it.
-            tailIdx = headIdx + _RichTextBoxScript.SelectionLength - 1
+            tailIdx = headIdx + _RichTextBoxScript.SelectedText.Length - 1
         End If
         Dim line As Integer = 0
         Dim acc As Integer = 0
@@ -362,7 +363,7 @@ Public Class ATTxtScrMngr
     Friend Sub SelectedCommentout(switchMode As Boolean)
         Dim str As String = _RichTextBoxScript.Text
         Dim selStart As Integer = _RichTextBoxScript.SelectionStart
-        Dim selTotalLen As Integer = _RichTextBoxScript.SelectionLength
+        Dim selTotalLen As Integer = _RichTextBoxScript.SelectedText.Length
         Dim selEnd As Integer = selStart + selTotalLen
         Dim selectedLineIdxList As New List(Of Integer)
         Dim lineIdx As Integer = 0
