@@ -191,6 +191,18 @@ int SetForegroundWindow(void *hwnd)
     if (!hwnd || !begin())
         return 0;
     root = DefaultRootWindow(dpy);
+    if (get_window_prop(root, "_NET_ACTIVE_WINDOW") == (Window)hwnd) {
+        /* Already active: Mono moves the keyboard focus back into a window only when the active
+           window changes, and a control of another window may have taken it since. Clear the
+           active window and set it again so that the window gets the focus, as on Windows. */
+        Atom active = XInternAtom(dpy, "_NET_ACTIVE_WINDOW", False);
+        Window none = None;
+        XChangeProperty(dpy, root, active, XA_WINDOW, 32, PropModeReplace, (unsigned char *)&none, 1);
+        XSync(dpy, False);
+        usleep(100000);
+        XChangeProperty(dpy, root, active, XA_WINDOW, 32, PropModeReplace, (unsigned char *)&hwnd, 1);
+        XSync(dpy, False);
+    }
     memset(&ev, 0, sizeof ev);
     ev.xclient.type = ClientMessage;
     ev.xclient.window = (Window)hwnd;
@@ -349,6 +361,9 @@ unsigned int SendInput(unsigned int n, INPUT *inputs, int cbSize)
             if (flags & buttons[b].flag)
                 XTestFakeButtonEvent(dpy, buttons[b].button, buttons[b].down, CurrentTime);
         XSync(dpy, False);
+        /* The window manager holds pointer events back briefly on a click; without a pause
+           a following move can overtake the release and the click misses its target. */
+        usleep(50 * 1000);
     }
     end();
     return n;

@@ -12,7 +12,17 @@ Public Module UiApp
     Public ReadOnly Property Main As telvaTo.ATForm
         Get
             If _main Is Nothing Then
-                Dim t As New Thread(Sub() GetType(telvaTo.ATForm).Assembly.EntryPoint.Invoke(Nothing, {New String() {}}))
+                ' Mono's text box painting now and then throws IndexOutOfRangeException from Draw on the
+                ' UI thread after a quick series of text changes; without a handler the application
+                ' framework would end the program.
+                AddHandler Application.ThreadException, Sub(s, e) Console.WriteLine("UI thread exception: " & e.Exception.ToString())
+                Dim t As New Thread(Sub()
+                                        Try
+                                            GetType(telvaTo.ATForm).Assembly.EntryPoint.Invoke(Nothing, {New String() {}})
+                                        Catch ex As Exception
+                                            Console.WriteLine("telvaTo ended: " & ex.ToString())
+                                        End Try
+                                    End Sub)
                 t.SetApartmentState(ApartmentState.STA)
                 t.IsBackground = True
                 t.Start()

@@ -64,6 +64,8 @@ Public Class ATCmdRunner
             System.Windows.Forms.SendKeys.SendWait("^({HOME})")
             System.Windows.Forms.SendKeys.SendWait("+(^({END}))")
             System.Windows.Forms.SendKeys.SendWait("^(c)")
+            ' Under Mono, SendWait returns before a window of another thread has copied.
+            System.Threading.Thread.Sleep(100)
             Dim valActual As String = CStr(System.Windows.Forms.Clipboard.GetData(System.Windows.Forms.DataFormats.StringFormat))
             ' The argument is used as a regular expression, not as literal text.
             If zenviTor.NSUtils.IsMatchPattern(valActual, param) Then
