@@ -339,7 +339,7 @@ unsigned int SendInput(unsigned int n, INPUT *inputs, int cbSize)
     };
     unsigned int i, b;
 
-    if (!inputs || cbSize < (int)sizeof(INPUT) || !begin())
+    if (!inputs || cbSize < (int)sizeof(INPUT))
         return 0;
     for (i = 0; i < n; i++) {
         const INPUT *in = (const INPUT *)((const char *)inputs + (size_t)i * cbSize);
@@ -347,6 +347,8 @@ unsigned int SendInput(unsigned int n, INPUT *inputs, int cbSize)
 
         if (in->type != 0)
             continue;
+        if (!begin())
+            return 0;
         if (flags & 0x0001) {
             if (flags & 0x8000) {
                 int scr = DefaultScreen(dpy);
@@ -361,11 +363,12 @@ unsigned int SendInput(unsigned int n, INPUT *inputs, int cbSize)
             if (flags & buttons[b].flag)
                 XTestFakeButtonEvent(dpy, buttons[b].button, buttons[b].down, CurrentTime);
         XSync(dpy, False);
+        end();
         /* The window manager holds pointer events back briefly on a click; without a pause
-           a following move can overtake the release and the click misses its target. */
+           a following move can overtake the release and the click misses its target. The lock
+           is not held here, so GetKeyState sees the button down meanwhile. */
         usleep(50 * 1000);
     }
-    end();
     return n;
 }
 

@@ -13,7 +13,7 @@ Public Class RunnerTests
 
     ''' <summary>A window of the test's own with a text box and a button 押す that counts its clicks.</summary>
     Friend Shared Function ShowTarget(title As String, Optional clicks As List(Of String) = Nothing) As Form
-        Return Ui(Function()
+        Dim target As Form = Ui(Function()
                       Dim f As New Form With {.Text = title, .StartPosition = FormStartPosition.Manual, .Location = New Drawing.Point(700, 100)}
                       Dim box As New TextBox With {.Name = "box", .Width = 200}
                       Dim btn As New Button With {.Text = "押す", .Top = 40, .Width = 100, .Height = 40}
@@ -22,6 +22,8 @@ Public Class RunnerTests
                       f.Show()
                       Return f
                   End Function)
+        WaitUntil(Function() Ui(Function() Form.ActiveForm Is target))
+        Return target
     End Function
 
     Private Function D(name As String) As String
