@@ -21,6 +21,7 @@ Public Class ATForm
     Private Sub ATForm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
         If _recManager.IsRunning() Then
             _recManager.EndRec()
+            ToolStripMenuItemRec.Checked = False
         End If
         If Not _txtScrMngr.SaveCurrentScript() Then
             e.Cancel = True
