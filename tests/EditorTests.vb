@@ -116,11 +116,13 @@ Public Class EditorTests
         Assert.NotNull(config.DefReplaceListValA)
         config.DfDirA = "dirA"
         config.DefReplaceListValA = New List(Of String) From {"x"}
+        config.DefReplaceListValB = New List(Of String) From {"y"}
         config.Save()
         Dim path As String = IO.Path.Combine(Application.StartupPath, "ATConfig.xml")
         Dim read As ATConfig = DirectCast(zenviTor.NSUtils.ReadObject(path, GetType(ATConfig)), ATConfig)
         Assert.Equal("dirA", read.DfDirA)
         Assert.Equal({"x"}, read.DefReplaceListValA)
+        Assert.Equal({"y"}, read.DefReplaceListValB)
         IO.File.Delete(path)
     End Sub
 End Class

@@ -65,10 +65,12 @@ Public Class WinApiTests
                      Main.ToolStripMenuItemRec.PerformClick()
                  End Sub)
             Assert.True(Ui(Function() Main.ToolStripMenuItemRec.Checked))
+            Threading.Thread.Sleep(300)
             Dim p As Drawing.Point = Center(target)
             Click(p)
             Dim expected As String = "stp 1" & vbLf & "mus {" & p.X & ", " & p.Y & "} ' ｸﾘｯｸ" & vbLf & "stp 300 'ｲﾝﾀｰﾊﾞﾙ0.3秒" & vbLf
-            WaitUntil(Function() Ui(Function() Main.RichTextBoxScript.Text) = expected)
+            WaitUntil(Function() Ui(Function() Main.RichTextBoxScript.Text).Contains("stp 300"))
+            Assert.Equal(expected, Ui(Function() Main.RichTextBoxScript.Text))
 
             UiDo(Sub() Main.ToolStripMenuItemRec.PerformClick())
             Assert.False(Ui(Function() Main.ToolStripMenuItemRec.Checked))

@@ -51,8 +51,10 @@ Public Class ATIntegrationDfForm
         ATConfig.getInstance().DfDirB = TextBoxDirB.Text
         Dim listB As List(Of String) = New List(Of String)
         Dim listA As List(Of String) = New List(Of String)
-        ' Every grid row is saved in order, and the A and B lists stay the same length.
+        ' Every grid row but the empty new row is saved in order, and the A and B lists stay the
+        ' same length.
         For Each data As DataGridViewRow In DataGVCondition.Rows
+            If data.IsNewRow Then Continue For
             listA.Add(CStr(data.Cells("ValA").Value))
             listB.Add(CStr(data.Cells("ValB").Value))
         Next

@@ -25,6 +25,7 @@ Public Class FormDfCSVDGVSet
         For Each dgv As DataGridView In _dgvs
             dgv.Rows.Clear()
             ' Each grid starts with one column named "0", so ColumnCount starts at 1.
+            dgv.Columns.Clear()
             dgv.Columns.Add("0", "0")
         Next
     End Sub

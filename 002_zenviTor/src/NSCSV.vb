@@ -26,7 +26,7 @@ Public Class NSCSV
 
     Private Shared Function Execute(ByVal csvText As String) As List(Of List(Of String))
 
-        csvText = csvText.Trim(vbNewLine)
+        csvText = csvText.Trim(vbNewLine.ToCharArray())
 
         Dim list As New List(Of List(Of String))
         Dim list2 As New List(Of String)
