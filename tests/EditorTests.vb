@@ -78,6 +78,24 @@ Public Class EditorTests
     End Sub
 
     <Fact>
+    Public Sub UndoStopsAtTheBaselineAndNewStopsWhenSavingIsCancelled()
+        NewScript()
+        SetScript("stp 1")
+        UiDo(Sub() Main.ToolStripMenuItemUndo.PerformClick())
+        UiDo(Sub() Main.ToolStripMenuItemUndo.PerformClick())
+        Assert.Equal("", Ui(Function() Main.RichTextBoxScript.Text))
+        WaitForForm(Function(f) TypeOf f Is zenviTor.NSToastDialog AndAlso f.Controls(0).Text = "これ以上戻せません。")
+
+        SetScript("stp 2")
+        UiDo(Sub() Main.BeginInvoke(Sub() Main.ToolStripMenuItemNew.PerformClick()))
+        Answer("AT", DialogResult.Yes)
+        Answer("名前を付けて保存", DialogResult.Cancel)
+        Assert.Equal("stp 2", Ui(Function() Main.RichTextBoxScript.Text))
+        Assert.Equal(" - telvaTo (更新)", Ui(Function() Main.Text))
+        NewScript()
+    End Sub
+
+    <Fact>
     Public Sub ShowMsgSetCurrentWindowAndCheckDigitShowTheirText()
         UiDo(Sub()
                  Main.ShowMsg("a")

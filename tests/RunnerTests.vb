@@ -186,6 +186,12 @@ Public Class RunnerTests
     End Sub
 
     <Fact>
+    Public Sub AMissingOrBareTargetIsRejected()
+        Assert.Equal("2行目 [vdc 押す] でエラー：ターゲットが指定されていません。", RunScript("fo " & vbCrLf & "vdc 押す"))
+        Assert.Equal("1行目 [fo *] でエラー：ウインドウ名不正：*", RunScript("fo *"))
+    End Sub
+
+    <Fact>
     Public Sub RunSelectedLinesRunsOnlyThose()
         SetScript(String.Join(vbLf, {"mkdir " & D("0"), "mkdir " & D("1"), "mkdir " & D("2"), "mkdir " & D("3")}))
         UiDo(Sub()

@@ -19,6 +19,7 @@ Public Module UiApp
                 Dim t As New Thread(Sub()
                                         Try
                                             GetType(telvaTo.ATForm).Assembly.EntryPoint.Invoke(Nothing, {New String() {}})
+                                        Catch ex As ThreadAbortException
                                         Catch ex As Exception
                                             Console.WriteLine("telvaTo ended: " & ex.ToString())
                                         End Try
