@@ -45,18 +45,14 @@ Public Class RunnerTests
     <Fact>
     Public Sub MsgOkGoesOnAndCancelStops()
         SetScript("msg こんにちは" & vbLf & "mkdir " & D("a"))
-        UiDo(Sub() Main.ToolStripMenuItemRun.PerformClick())
+        StartRun(Function() Main.ToolStripMenuItemRun)
         Dim dlg As telvaTo.ATDialogMsg = DirectCast(WaitForDialog(MSG_TITLE), telvaTo.ATDialogMsg)
         Assert.Equal("こんにちは", CStr(dlg.Invoke(Function() dlg.RichTextBoxMsg.Text)))
         Answer(MSG_TITLE, DialogResult.OK)
-        WaitUntil(Function() MsgText() <> "")
+        Assert.Equal("実行が終了しました。", WaitRunEnd())
         Assert.True(IO.Directory.Exists(D("a")))
 
-        SetScript("ms x" & vbLf & "mkdir " & D("b"))
-        UiDo(Sub() Main.ToolStripMenuItemRun.PerformClick())
-        Answer(MSG_TITLE, DialogResult.Cancel)
-        WaitUntil(Function() MsgText() <> "")
-        Assert.Equal("1行目 [ms x] でエラー：ユーザの選択により中断", MsgText())
+        Assert.Equal("1行目 [ms x] でエラー：ユーザの選択により中断", RunScript("ms x" & vbLf & "mkdir " & D("b"), MSG_TITLE, DialogResult.Cancel))
         Assert.False(IO.Directory.Exists(D("b")))
     End Sub
 
@@ -98,17 +94,11 @@ Public Class RunnerTests
         IO.File.WriteAllText(D("src/sub/f.txt"), "f")
         IO.Directory.CreateDirectory(D("dst"))
         IO.File.WriteAllText(D("dst/old.txt"), "old")
-        SetScript("cpy " & D("src") & ">" & D("dst"))
-        UiDo(Sub() Main.ToolStripMenuItemRun.PerformClick())
-        Answer("確認", DialogResult.Yes)
-        WaitUntil(Function() MsgText() = "実行が終了しました。")
+        Assert.Equal("実行が終了しました。", RunScript("cpy " & D("src") & ">" & D("dst"), "確認", DialogResult.Yes))
         Assert.True(IO.File.Exists(D("dst/sub/f.txt")))
         Assert.True(IO.File.Exists(D("dst/old.txt")))
 
-        SetScript("rpl " & D("src") & ">" & D("dst"))
-        UiDo(Sub() Main.ToolStripMenuItemRun.PerformClick())
-        Answer("確認", DialogResult.Yes)
-        WaitUntil(Function() MsgText() = "実行が終了しました。")
+        Assert.Equal("実行が終了しました。", RunScript("rpl " & D("src") & ">" & D("dst"), "確認", DialogResult.Yes))
         Assert.True(IO.File.Exists(D("dst/sub/f.txt")))
         Assert.False(IO.File.Exists(D("dst/old.txt")))
     End Sub
@@ -134,19 +124,15 @@ Public Class RunnerTests
 
     <Fact>
     Public Sub MissingWindowAsksToRetryAndAutoRetryWaitsForIt()
-        SetScript("fo 無い窓" & vbLf & "vdc 押す")
-        UiDo(Sub() Main.ToolStripMenuItemRun.PerformClick())
-        Answer("確認", DialogResult.No)
-        WaitUntil(Function() MsgText() <> "")
-        Assert.Equal("2行目 [vdc 押す] でエラー：[無い窓]をアクティブ化できませんでした。", MsgText())
+        Assert.Equal("2行目 [vdc 押す] でエラー：[無い窓]をアクティブ化できませんでした。", RunScript("fo 無い窓" & vbLf & "vdc 押す", "確認", DialogResult.No))
 
         UiDo(Sub() Main.CheckBoxAutoRetry.Checked = True)
         SetScript("fo 後から開く窓" & vbLf & "vdc 押す")
-        UiDo(Sub() Main.ToolStripMenuItemRun.PerformClick())
+        StartRun(Function() Main.ToolStripMenuItemRun)
         WaitForDialog("待機中")
         Dim target As Form = ShowTarget("後から開く窓")
         Try
-            WaitUntil(Function() MsgText() = "実行が終了しました。", 30000)
+            Assert.Equal("実行が終了しました。", WaitRunEnd())
         Finally
             UiDo(Sub() target.Close())
         End Try
@@ -198,7 +184,8 @@ Public Class RunnerTests
                  Dim lines As String() = Main.RichTextBoxScript.Lines
                  Main.RichTextBoxScript.Select(lines(0).Length + 3, lines(1).Length + 2)
              End Sub)
-        Assert.Equal("実行が終了しました。", RunAndWait(Function() Main.ToolStripMenuItemRunSelected))
+        StartRun(Function() Main.ToolStripMenuItemRunSelected)
+        Assert.Equal("実行が終了しました。", WaitRunEnd())
         Assert.Equal("1,2", Dirs())
     End Sub
 
@@ -208,14 +195,14 @@ Public Class RunnerTests
         IO.File.WriteAllText(D("s2.txt"), "mkdir " & D("two"))
         IO.File.WriteAllText(D("bad.txt"), "stp x")
         SetScript("@SUITE" & vbLf & D("s1.txt") & vbLf & "' コメント" & vbLf & D("s2.txt"))
-        UiDo(Sub() Main.ToolStripMenuItemRun.PerformClick())
+        StartRun(Function() Main.ToolStripMenuItemRun)
         Assert.True(Ui(Function() Main.mode_auto))
         WaitUntil(Function() MsgText() = "スイートの実行が終了しました。", 30000)
         Assert.False(Ui(Function() Main.mode_auto))
         Assert.Equal("one,two", Dirs())
 
         SetScript("@SUITE" & vbLf & D("bad.txt") & vbLf & D("s1.txt"))
-        UiDo(Sub() Main.ToolStripMenuItemRun.PerformClick())
+        StartRun(Function() Main.ToolStripMenuItemRun)
         WaitUntil(Function() MsgText().Contains("でエラー"), 30000)
         Thread.Sleep(1000)
         Assert.False(Ui(Function() Main.mode_auto))

@@ -103,19 +103,26 @@ Public Module UiApp
         Return Ui(Function() Main.TextBoxMsg.Text)
     End Function
 
-    ''' <summary>Clicks the menu item and waits until the run is over; returns the message box's text.</summary>
-    Public Function RunAndWait(item As Func(Of ToolStripMenuItem)) As String
+    ''' <summary>Clears the message box and clicks the menu item that starts a run.</summary>
+    Public Sub StartRun(item As Func(Of ToolStripMenuItem))
         UiDo(Sub()
                  Main.TextBoxMsg.Text = ""
                  item().PerformClick()
              End Sub)
-        WaitUntil(Function() Ui(Function() item().Enabled AndAlso Main.TextBoxMsg.Text <> ""), 120000)
+    End Sub
+
+    ''' <summary>Waits until the run is over; returns the message box's text.</summary>
+    Public Function WaitRunEnd() As String
+        WaitUntil(Function() Ui(Function() Main.ToolStripMenuItemRun.Enabled AndAlso Main.TextBoxMsg.Text <> ""), 120000)
         Return MsgText()
     End Function
 
-    Public Function RunScript(text As String) As String
+    ''' <summary>Runs the script, answering the dialog titled answerTitle if one is given.</summary>
+    Public Function RunScript(text As String, Optional answerTitle As String = Nothing, Optional answer As DialogResult = DialogResult.None) As String
         SetScript(text)
-        Return RunAndWait(Function() Main.ToolStripMenuItemRun)
+        StartRun(Function() Main.ToolStripMenuItemRun)
+        If answerTitle IsNot Nothing Then UiApp.Answer(answerTitle, answer)
+        Return WaitRunEnd()
     End Function
 
     Public Function TempDir() As String
