@@ -38,12 +38,16 @@ Public Class EditorTests
     End Sub
 
     <Fact>
-    Public Sub ClosingWithAChangedScriptAsksToSave()
+    Public Sub ClosingStopsRecordingAndAsksToSaveAChangedScript()
         NewScript()
         SetScript("stp 1")
-        UiDo(Sub() Main.BeginInvoke(Sub() Main.Close()))
+        UiDo(Sub()
+                 Main.ToolStripMenuItemRec.PerformClick()
+                 Main.BeginInvoke(Sub() Main.Close())
+             End Sub)
         Answer("AT", DialogResult.Cancel)
         Assert.True(Ui(Function() Main.Visible))
+        Assert.False(Ui(Function() Main.ToolStripMenuItemRec.Checked))
         NewScript()
     End Sub
 
