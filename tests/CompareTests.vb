@@ -158,6 +158,19 @@ Public Class CompareTests
                     "行ｲﾝﾃﾞｯｸｽ[2] []{列ｲﾝﾃﾞｯｸｽ[0](id) で不一致{A側の値[$列データなし];B側の値[2]};列ｲﾝﾃﾞｯｸｽ[1](name) で不一致{A側の値[$列データなし];B側の値[z]}}}}",
                 "【INFO】キーワード集計(0)",
                 "【INFO】サイズ、コンテンツ一致(2){ﾌｧｲﾙ名[eq.csv] ;ﾌｧｲﾙ名[same.txt] }"}, Df(f))
+
+            ' CSV比較 opens each selected file, also after the first one has been remembered.
+            For Each name As String In {"d.csv", "eq.csv"}
+                Dim csv As ATCsvDfForm = Ui(Function()
+                                                f.TreeViewResult.SelectedNode = f.TreeViewResult.Nodes(0).Nodes.Cast(Of TreeNode)().
+                                                    SelectMany(Function(n) n.Nodes.Cast(Of TreeNode)()).First(Function(n) n.Text = "ﾌｧｲﾙ名[" & name & "] ")
+                                                f.ToolStripMenuItemCSVDf.PerformClick()
+                                                Return Application.OpenForms.OfType(Of ATCsvDfForm)().Single()
+                                            End Function)
+                Assert.Equal(IO.Path.Combine(_dir, "B", name), Ui(Function() csv.TextBoxCsvB.Text))
+                Assert.Equal(IO.File.ReadAllLines(IO.Path.Combine(_dir, "A", name))(0), Ui(Function() Grid(csv.DGVA).Split("/"c)(0)))
+                UiDo(Sub() csv.Close())
+            Next
         Finally
             UiDo(Sub() f.Close())
         End Try
@@ -246,6 +259,19 @@ Public Class CompareTests
                      "new.txt{" & newFile & ";新規のファイルです。}}", PreImport(dest, "u", other, here))
         Assert.False(IO.Directory.Exists(dest))
         Assert.Equal(before, snapshot())
+    End Sub
+
+    <Fact>
+    Public Sub TimeModeExtractionTakesTheFilesWrittenSinceTheDateWithoutASnapshot()
+        Put("here/new.txt", "n")
+        IO.File.SetLastWriteTime(Put("here/old.txt", "o"), DateTime.Now.AddDays(-2))
+        Dim dest As String = IO.Path.Combine(_dir, "dest")
+        IO.Directory.CreateDirectory(dest)
+        Dim m As MethodInfo = GetType(ATDevSupport).GetMethod("Exec", BindingFlags.NonPublic Or BindingFlags.Static)
+        Dim n As TreeNode = DirectCast(m.Invoke(Nothing, {dest, "u", IO.Path.Combine(_dir, "other"), DateTime.Now.AddDays(-1), IO.Path.Combine(_dir, "here"), True}), TreeNode)
+        Assert.Equal("u{追加・更新ファイル{new.txt}}", n.Text & "{" & n.Nodes(0).Text & "{" & n.Nodes(0).Nodes(0).Text & "}}")
+        Assert.Equal({"new.txt"}, IO.Directory.GetFiles(IO.Path.Combine(dest, "u")).Select(Function(p) IO.Path.GetFileName(p)))
+        Assert.True(IO.File.Exists(IO.Path.Combine(dest, "ATDevSupport_RESULT", "u.xml")))
     End Sub
 
     <Fact>

@@ -75,6 +75,12 @@ Public Class EditorTests
              End Sub)
         Assert.Equal("'stp 1" & vbLf & "stp 2" & vbLf, Ui(Function() Main.RichTextBoxScript.Text))
         Assert.Equal("'stp 1" & vbLf, Ui(Function() Main.RichTextBoxScript.SelectedText))
+        UiDo(Sub()
+                 Main.RichTextBoxScript.Select(2, 0)
+                 Main.ToolStripMenuItemCommentSwitch.PerformClick()
+             End Sub)
+        Assert.Equal("stp 1" & vbLf & "stp 2" & vbLf, Ui(Function() Main.RichTextBoxScript.Text))
+        Assert.Equal(2, Ui(Function() Main.RichTextBoxScript.SelectionStart))
 
         UiDo(Sub() Main.ToolStripMenuItemSelectAll.PerformClick())
         Assert.Equal(Ui(Function() Main.RichTextBoxScript.Text), Ui(Function() Main.RichTextBoxScript.SelectedText))

@@ -169,6 +169,8 @@ Public Class RunnerTests
         Assert.StartsWith("1行目 [#ENDREPEAT] でエラー：", RunScript("#ENDREPEAT"))
         Assert.StartsWith("1行目 [#ENDIF] でエラー：", RunScript("#ENDIF"))
         Assert.StartsWith("3行目 [#IF a=1 THEN] でエラー：", RunScript("#inc a" & vbCrLf & "#IF a=1 THEN" & vbCrLf & "#IF a=1 THEN"))
+        Assert.Equal("2行目 [#IF v=1 THEN] でエラー：#IFの中で#IFは使えません。", RunScript(String.Join(vbCrLf, {"#IF v=9 THEN", "#IF v=1 THEN", "#ENDIF", "mkdir " & D("after"), "#ENDIF"})))
+        Assert.False(IO.Directory.Exists(D("after")))
     End Sub
 
     <Fact>
@@ -180,13 +182,20 @@ Public Class RunnerTests
     <Fact>
     Public Sub RunSelectedLinesRunsOnlyThose()
         SetScript(String.Join(vbLf, {"mkdir " & D("0"), "mkdir " & D("1"), "mkdir " & D("2"), "mkdir " & D("3")}))
-        UiDo(Sub()
-                 Dim lines As String() = Main.RichTextBoxScript.Lines
-                 Main.RichTextBoxScript.Select(lines(0).Length + 3, lines(1).Length + 2)
-             End Sub)
-        StartRun(Function() Main.ToolStripMenuItemRunSelected)
-        Assert.Equal("実行が終了しました。", WaitRunEnd())
-        Assert.Equal("1,2", Dirs())
+        Dim n As Integer = ("mkdir " & D("0")).Length + 1
+        Dim runSelected = Function(start As Integer, length As Integer) As String
+                              For Each x As String In IO.Directory.GetDirectories(_dir)
+                                  IO.Directory.Delete(x)
+                              Next
+                              UiDo(Sub() Main.RichTextBoxScript.Select(start, length))
+                              StartRun(Function() Main.ToolStripMenuItemRunSelected)
+                              Assert.Equal("実行が終了しました。", WaitRunEnd())
+                              Return Dirs()
+                          End Function
+        Assert.Equal("1,2", runSelected(n + 2, n + 1))
+        ' Whole lines 2-3, up to the line break that ends line 3, then a bare caret on line 4.
+        Assert.Equal("1,2", runSelected(n, 2 * n))
+        Assert.Equal("3", runSelected(3 * n + 2, 0))
     End Sub
 
     <Fact>

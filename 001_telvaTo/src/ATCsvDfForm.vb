@@ -24,8 +24,7 @@ Public Class ATCsvDfForm
     Public Sub New(p1 As String, p2 As String)
         ' この呼び出しは、Windows フォーム デザイナで必要です。
         InitializeComponent()
-        ' Load runs after this and replaces these paths with the remembered ones whenever those
-        ' files exist.
+        ' Load keeps these paths; the remembered ones fill only empty boxes.
         SetPath(p1, p2)
 
     End Sub
@@ -35,11 +34,11 @@ Public Class ATCsvDfForm
         Dim filePathA As String = ATConfig.getInstance.DfCSVfileA
         Dim filePathB As String = ATConfig.getInstance.DfCSVfileB
 
-        ' Remembered paths are restored only if the file is still there.
-        If (System.IO.File.Exists(filePathA)) Then
+        ' Remembered paths are restored only into an empty box and only if the file is still there.
+        If (Me.TextBoxCsvA.Text = "" AndAlso System.IO.File.Exists(filePathA)) Then
             Me.TextBoxCsvA.Text = filePathA
         End If
-        If (System.IO.File.Exists(filePathB)) Then
+        If (Me.TextBoxCsvB.Text = "" AndAlso System.IO.File.Exists(filePathB)) Then
             Me.TextBoxCsvB.Text = filePathB
         End If
 

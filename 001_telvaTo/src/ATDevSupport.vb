@@ -271,7 +271,7 @@ Public Class ATDevSupport
         End If
 
         Dim otherResult As FileConfigXML = Nothing
-        If Not IsNothing(otherEnvRoot) Then
+        If File.Exists(otherXmlPath) Then
 
             otherResult = ReadFileConfig(otherXmlPath)
         End If

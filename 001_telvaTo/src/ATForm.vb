@@ -271,20 +271,21 @@ Public Class ATForm
             ifMngr.FinishIf()
             Return idx
         End If
+        ' An #IF block may not hold another, whether its condition was true or false.
+        Dim scIf As ATScript_IF = ATScript.ParseIf(line)
+        If scIf IsNot Nothing AndAlso scIf.patternIfHead AndAlso ifMngr.IsRunningIf() Then
+            Throw New Exception("#IFの中で#IFは使えません。")
+        End If
         If ifMngr.modeOfSkip Then
             Return idx
         End If
 
-        Dim scIf As ATScript_IF = ATScript.ParseIf(line)
         If scIf IsNot Nothing Then
             Dim condition As Boolean = ATUtils.ReplaceVar(scIf.GetIfVal()).Equals(ATVars.GetLocalVar(scIf.GetIfVar()))
             If "!=".Equals(scIf.GetIfVarOp()) Then
                 condition = Not condition
             End If
             If scIf.patternIfHead Then
-                If ifMngr.IsRunningIf() Then
-                    Throw New Exception("#IFの中で#IFは使えません。")
-                End If
                 ifMngr.StartIf(idx, condition)
             ElseIf condition Then
                 Return RunLine(scIf.GetIfSc(), idx, wrap, loopMngr, ifMngr)

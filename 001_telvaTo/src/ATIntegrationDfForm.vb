@@ -182,7 +182,7 @@ Public Class ATIntegrationDfForm
         ' Substring(6, 5) gives "a.csv". Any text appended after "] " ends up inside the extracted
         ' name.
         Dim fileName As String = treeViewText.Substring(6, treeViewText.Length - 8)
-        Dim csvDf = New ATCsvDfForm(Me.TextBoxDirA.Text & "\" & fileName, Me.TextBoxDirB.Text & "\" & fileName)
+        Dim csvDf = New ATCsvDfForm(IO.Path.Combine(Me.TextBoxDirA.Text, fileName), IO.Path.Combine(Me.TextBoxDirB.Text, fileName))
         csvDf.Show()
     End Sub
 

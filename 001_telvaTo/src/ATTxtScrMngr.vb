@@ -147,7 +147,8 @@ Public Class ATTxtScrMngr
     Friend Function GetScriptTtextSelIdx() As Integer()
         Dim r As Integer() = {0, 0}
         Dim headIdx As Integer = _RichTextBoxScript.SelectionStart
-        Dim tailIdx As Integer = 0
+        ' A bare caret selects its own line.
+        Dim tailIdx As Integer = headIdx
         ' SelectedText.Length, as Mono's SelectionLength counts each line break twice.
         If 0 < _RichTextBoxScript.SelectedText.Length Then
             ' The tail is the last selected character, not the one after it.
@@ -156,7 +157,8 @@ Public Class ATTxtScrMngr
         Dim line As Integer = 0
         Dim acc As Integer = 0
         For Each l As String In Split(_RichTextBoxScript.Text, LINE_SEPARATOR_RICH)
-            Dim ends As Integer = acc + l.Length - 1
+            ' A line break belongs to the line it ends.
+            Dim ends As Integer = acc + l.Length
             If acc <= headIdx AndAlso headIdx <= ends Then
                 r(0) = line
             End If
@@ -449,7 +451,8 @@ Public Class ATTxtScrMngr
             End If
         Next
         _RichTextBoxScript.Text = builder.ToString
-        _RichTextBoxScript.Select(selStart, selLen)
+        ' Removing more quotes than were selected leaves the caret where it was.
+        _RichTextBoxScript.Select(selStart, Math.Max(selLen, 0))
     End Sub
 
     Public Sub Undo()
