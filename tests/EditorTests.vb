@@ -84,6 +84,11 @@ Public Class EditorTests
 
         UiDo(Sub() Main.ToolStripMenuItemSelectAll.PerformClick())
         Assert.Equal(Ui(Function() Main.RichTextBoxScript.Text), Ui(Function() Main.RichTextBoxScript.SelectedText))
+        UiDo(Sub()
+                 Main.RichTextBoxScript.Select(Main.RichTextBoxScript.TextLength, 0)
+                 Main.ToolStripMenuItemSelectAll.PerformClick()
+             End Sub)
+        Assert.Equal("stp 1" & vbLf & "stp 2" & vbLf, Ui(Function() Main.RichTextBoxScript.SelectedText))
         NewScript()
     End Sub
 

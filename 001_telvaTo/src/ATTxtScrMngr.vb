@@ -173,7 +173,9 @@ Public Class ATTxtScrMngr
 
     ''' <summary>[当クラスのインターフェース]すべて選択</summary>
     Friend Sub SelectAll()
-        _RichTextBoxScript.SelectAll()
+        ' Select(0, TextLength), as Mono's SelectAll selects nothing when the caret is at the end
+        ' of a text that ends with a line break.
+        _RichTextBoxScript.Select(0, _RichTextBoxScript.TextLength)
     End Sub
 
     ''' <summary>[当クラスのインターフェース]特定のスクリプト行選択</summary>
