@@ -111,6 +111,22 @@ Public Class CompareTests
         Finally
             UiDo(Sub() f.Close())
         End Try
+
+        ' Without a file the grid shows a placeholder row, on which the dummy row menu does nothing.
+        f = ShowCsv(IO.Path.Combine(_dir, "none1.csv"), IO.Path.Combine(_dir, "none2.csv"))
+        Try
+            UiDo(Sub() f.ButtonSwitchMode.PerformClick())
+            WinApiTests.Click(Ui(Function() f.DGVA.PointToScreen(f.DGVA.GetCellDisplayRectangle(0, 0, False).Location + New Drawing.Size(5, 5))),
+                              ATCmdRunner.MOUSEEVENTF_RIGHTDOWN, ATCmdRunner.MOUSEEVENTF_RIGHTUP)
+            WaitUntil(Function() Ui(Function() f.ContextMenuStripCellEdit.Visible))
+            UiDo(Sub()
+                     f.DGVA.Rows(0).Selected = True
+                     f.ToolStripMenuItemDeleteDumyRows.PerformClick()
+                 End Sub)
+            Assert.Equal("$No Data$", cell(f.DGVA, 0, 0))
+        Finally
+            UiDo(Sub() f.Close())
+        End Try
     End Sub
 
     <Fact>
@@ -197,6 +213,10 @@ Public Class CompareTests
             Assert.Equal("【ERROR】コンテンツ不一致(0)", r(3))
             Assert.Equal(tally, r(4))
             Assert.Equal("【INFO】サイズ、コンテンツ一致(1){ﾌｧｲﾙ名[k.csv] }", r(5))
+
+            ' A rule with an empty A cell replaces the B value with empty text.
+            UiDo(Sub() f.DataGVCondition.Rows.Insert(0, Nothing, "x"))
+            Assert.Equal("【INFO】キーワード集計(3){A:k1 B:k1{k.csv};A:k2 B:{k.csv};k}", Df(f)(4))
         Finally
             UiDo(Sub() f.Close())
         End Try

@@ -13,13 +13,13 @@ Public Class WinApiTests
                   End Function)
     End Function
 
-    Private Shared Sub Click(p As Drawing.Point)
+    Friend Shared Sub Click(p As Drawing.Point, Optional down As Integer = ATCmdRunner.MOUSEEVENTF_LEFTDOWN, Optional up As Integer = ATCmdRunner.MOUSEEVENTF_LEFTUP)
         Dim ev(2) As ATCmdRunner.MOEVENTS
         ev(0).mx = CInt(p.X * 65535 / Screen.PrimaryScreen.Bounds.Width)
         ev(0).my = CInt(p.Y * 65535 / Screen.PrimaryScreen.Bounds.Height)
         ev(0).mFrg = ATCmdRunner.MOUSE_MOVED Or ATCmdRunner.MOUSEEVENTF_ABSOLUTE
-        ev(1).mFrg = ATCmdRunner.MOUSEEVENTF_LEFTDOWN
-        ev(2).mFrg = ATCmdRunner.MOUSEEVENTF_LEFTUP
+        ev(1).mFrg = down
+        ev(2).mFrg = up
         ATWinAPIUtils.SedMouseInput(ev)
     End Sub
 

@@ -45,6 +45,7 @@ Public Class ATCmdRunner
                 msg.RichTextBoxMsg.Text = param
                 msg.StartPosition = FormStartPosition.CenterScreen
                 Dim dr = msg.ShowDialog
+                msg.Dispose()
                 If dr = Windows.Forms.DialogResult.Cancel Then
                     Throw New ATScriptException("ユーザの選択により中断")
                 End If

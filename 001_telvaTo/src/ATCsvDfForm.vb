@@ -440,8 +440,9 @@ Public Class ATCsvDfForm
                 End If
 
                 ' Indexes are passed in ascending order from rowFirst to rowEnd, one call per row.
+                ' Without a loaded file csv is Nothing and no row is added.
                 For i As Integer = rowFirst To rowEnd
-                    csv.AddDummyRow(i)
+                    csv?.AddDummyRow(i)
 
                 Next
             End If
@@ -492,7 +493,7 @@ Public Class ATCsvDfForm
             End If
 
             For i As Integer = rowFirst To rowEnd
-                csv.DelDummyRow(i)
+                csv?.DelDummyRow(i)
 
             Next
             Me.ResetView()

@@ -463,9 +463,9 @@ Public Class ATIntegrationDfForm
                     ' Replacement rules rewrite only the B value, mapping a ValB spelling to the
                     ' ValA spelling before comparing. Rules run in grid order, so a later rule can
                     ' rewrite the output of an earlier one. A rule whose ValB cell is empty
-                    ' (Nothing) never matches.
+                    ' (Nothing) never matches; an empty ValA cell gives empty text.
                     If bVal.Equals(row.Cells("ValB").Value) Then
-                        bVal = CType(row.Cells("ValA").Value, String)
+                        bVal = If(CType(row.Cells("ValA").Value, String), "")
                     End If
                 Next
 
@@ -527,10 +527,12 @@ Public Class ATIntegrationDfForm
     ''' </summary>
     Private Shared Function ToDebugString(list As List(Of String)) As String
         Dim sb As New StringBuilder()
+        Dim first As Boolean = True
         For Each str As String In list
-            If sb.Length > 0 Then
+            If Not first Then
                 sb.Append(", ")
             End If
+            first = False
             sb.Append(str)
         Next
         sb.Insert(0, "[")

@@ -17,6 +17,8 @@ Class ATRecManager
 
     Public Sub StartRec()
         _thread = New System.Threading.Thread(AddressOf Monitor)
+        ' A background thread, so the endless polling does not keep the process alive after exit.
+        _thread.IsBackground = True
         _thread.Start()
     End Sub
 

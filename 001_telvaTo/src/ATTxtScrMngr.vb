@@ -95,7 +95,7 @@ Public Class ATTxtScrMngr
             ' drops the separator after the folder.
             Dim param_fullpath = New System.IO.FileInfo(param).FullName
             Dim app_fullpath = New System.IO.DirectoryInfo(Application.StartupPath).FullName
-            If param_fullpath.StartsWith(app_fullpath) Then
+            If param_fullpath.StartsWith(app_fullpath & IO.Path.DirectorySeparatorChar) Then
                 path = param_fullpath.Substring(app_fullpath.Length + 1)
             End If
             _TextBoxScriptPath.Text = path
@@ -374,8 +374,9 @@ Public Class ATTxtScrMngr
 
         'ライン一覧
         'コメントアウト対象ライン一覧
-        For idx As Integer = 0 To str.Length - 1
-            Dim c As String = str(idx)
+        ' Runs one past the last character, so a caret at the very end marks the last line.
+        For idx As Integer = 0 To str.Length
+            Dim c As String = Mid(str, idx + 1, 1)
 
             '選択範囲中とは
             '1.カーソル位置を含む場合
@@ -383,9 +384,9 @@ Public Class ATTxtScrMngr
             ' 選択                                                   | 選択内カーソル  |     '          | #          | Enter
             ' [l...t][i]ghlighter parses [l...t][i]ghlighted script. | [l...t]highli[g | hter parses, l | ...t]highli[ | [i]ghlight | ed script.
             Dim isAbleigned As Boolean
-            ' selEnd is inclusive, so a bare caret still marks its own line. The list stays
+            ' selEnd is exclusive, but a bare caret still marks its own line. The list stays
             ' ascending with no duplicates.
-            If (idx >= selStart AndAlso idx <= selEnd) Then
+            If (idx = selStart OrElse (idx > selStart AndAlso idx < selEnd)) Then
                 isAbleigned = True
             Else
                 isAbleigned = False
@@ -412,7 +413,7 @@ Public Class ATTxtScrMngr
         Dim indexLines = New List(Of Integer)
         Dim tmpIdx As Integer = 0
         indexLines.Add(tmpIdx)
-        While (True)
+        While (tmpIdx < str.Length)
             tmpIdx = str.IndexOf(vbLf, tmpIdx + 1)
             If tmpIdx <> -1 Then
                 indexLines.Add(tmpIdx)
@@ -427,10 +428,9 @@ Public Class ATTxtScrMngr
         Dim builder = New System.Text.StringBuilder
         For idx As Integer = 0 To splitStr.Count - 1
             Dim ln As String
-            ' Each part is rejoined with LF; the empty part Split gives after a trailing LF gets
-            ' none.
-            If (idx = splitStr.Count - 1 AndAlso str.EndsWith(vbLf)) Then
-                '末尾が改行なら
+            ' Each part is rejoined with LF; the last part gets none, so a trailing LF stays as it
+            ' was.
+            If (idx = splitStr.Count - 1) Then
                 ln = ""
             Else
                 ln = vbLf
@@ -458,12 +458,12 @@ Public Class ATTxtScrMngr
     End Sub
 
     Public Sub Undo()
-        ' Set even if nothing can be popped.
-        _caretaker.Undoing = True
         Dim memento As EditorMemento = _caretaker.PopMemento()
         If IsNothing(memento) Then
             zenviTor.NSToastDialog.ShowTemporary("これ以上戻せません。")
         Else
+            ' Set only when text is restored, so the next real edit is still recorded.
+            _caretaker.Undoing = True
             SetScriptText(memento._text)
             ' The caret returns to where it was when this entry was pushed.
             _atForm.RichTextBoxScript.Select(memento._selectedIndex, 0)
