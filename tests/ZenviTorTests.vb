@@ -161,9 +161,10 @@ Public Class ZenviTorTests
             Assert.Equal("<p>こんにちは</p>", NSUtils.HttpGetHtml(url & "page", Text.Encoding.UTF8, cookies, 5000))
 
             Dim header As New NSMap()
-            Dim posted As String() = NSUtils.HttpPost(url & "form", Text.Encoding.UTF8, New Hashtable From {{"a", "1"}, {"b", "two"}}, cookies, 5000, header).Split("|"c)
+            Dim posted As String() = NSUtils.HttpPost(url & "form", Text.Encoding.UTF8, New Hashtable From {{"a", "1"}, {"b", "two"}, {"c d", "x&y=z 値"}}, cookies, 5000, header).Split("|"c)
             Assert.Equal("application/x-www-form-urlencoded", posted(0))
-            Assert.Equal({"a=1", "b=two"}, posted(1).Split({"&"c}, StringSplitOptions.RemoveEmptyEntries).OrderBy(Function(x) x))
+            Assert.Equal({"a=1", "b=two", "c d=x&y=z 値"}, posted(1).Split({"&"c}, StringSplitOptions.RemoveEmptyEntries).
+                         Select(Function(x) String.Join("=", x.Split("="c).Select(AddressOf WebUtility.UrlDecode))).OrderBy(Function(x) x, StringComparer.Ordinal))
             Assert.Equal("sid=abc", posted(2))
             Assert.Equal("ok", header.GetString("X-Zen"))
         Finally
@@ -208,6 +209,8 @@ Public Class ZenviTorTests
         Assert.Equal({"k", "n"}, map.KeySetAsStringList().OrderBy(Function(x) x))
         Assert.Equal({"[k] v", "[n] 5"}, map.KeyValueSet().Select(Function(kv) kv.ToString()).OrderBy(Function(x) x))
         Assert.Contains(map.ToString(), {"{k=v,n=5}", "{n=5,k=v}"})
+        map.Put("l", New List(Of String) From {"x"})
+        Assert.Equal(map.GetString("l"), map.KeyValueSet().Single(Function(kv) kv.key = "l").value)
     End Sub
 
     <Fact>

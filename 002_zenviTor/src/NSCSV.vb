@@ -102,6 +102,7 @@ Public Class NSCSV
         Inherits Exception
         Public _message As String
         Public Sub New(ByVal message As String)
+            MyBase.New(message)
             Me._message = message
         End Sub
     End Class

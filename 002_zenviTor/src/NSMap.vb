@@ -84,7 +84,7 @@ Public Class NSMap
         For Each key As Object In MapData.Keys
             Dim kv As New NSKeyValue()
             kv.key = key
-            kv.value = MapData(key)
+            kv.value = GetString(key)
             kvList.Add(kv)
         Next
 

@@ -34,6 +34,7 @@ Public Class NSRichMessageBox
         dlg.Text = caption
         dlg.DisplayMessage(msgString)
         dlg.ShowDialog()
+        dlg.Dispose()
     End Sub
 
     Private Sub ButtonOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonOK.Click

@@ -153,7 +153,13 @@ Public Class NSTest
             If Not Me.DateValue.Equals(obj.DateValue) Then
                 Return False
             End If
+            If Me.ListValue.Count() <> obj.ListValue.Count() Then
+                Return False
+            End If
             For i As Integer = 0 To Me.ListValue.Count() - 1
+                If Me.ListValue(i).Count() <> obj.ListValue(i).Count() Then
+                    Return False
+                End If
                 For j As Integer = 0 To Me.ListValue(i).Count() - 1
                     If Not Me.ListValue(i)(j).Equals(obj.ListValue(i)(j)) Then
                         Return False

@@ -6,6 +6,7 @@ Public MustInherit Class NSTestBase
     Protected randomObject As New Random()
     Private resultList As New List(Of TestResult)
     Public Sub ExecuteTest()
+        resultList.Clear()
         TestAll()
         Dim passCount As Integer = 0
         Dim failCount As Integer = 0

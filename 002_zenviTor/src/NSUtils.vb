@@ -236,7 +236,7 @@ Public Class NSUtils
     ' リソースからテキスト読み込みをする
     Public Shared Function ReadTextFromResource(resourceName As String, enc As System.Text.Encoding) As String
         Dim assembly As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly()
-        Dim sr As New IO.StreamReader(assembly.GetManifestResourceStream(resourceName), System.Text.Encoding.UTF8)
+        Dim sr As New IO.StreamReader(assembly.GetManifestResourceStream(resourceName), enc)
         Dim ret As String = sr.ReadToEnd()
         sr.Close()
         Return ret
@@ -259,7 +259,7 @@ Public Class NSUtils
     Private Shared Function CreateProperty(text As String) As Hashtable
         Dim ret As New Hashtable()
         Dim lines As New List(Of String)
-        For Each line As String In Split(text, vbCrLf)
+        For Each line As String In Split(Replace(text, vbCrLf, vbLf), vbLf)
 
             If String.IsNullOrEmpty(line) OrElse line.StartsWith("#") OrElse line.IndexOf("=") = -1 Then
                 Continue For
@@ -301,14 +301,16 @@ Public Class NSUtils
         If IsNothing(obj) Then
             Throw New Exception("保存するオブジェクトがNothingです。")
         End If
-        Dim fs As New FileStream(filePath, FileMode.Create)
+        ' Serialized in memory first, so a failure leaves the saved file as it was.
+        Dim ms As New MemoryStream()
         Try
             Dim xmlS As New XmlSerializer(obj.GetType())
-            xmlS.Serialize(fs, obj)
+            xmlS.Serialize(ms, obj)
+            File.WriteAllBytes(filePath, ms.ToArray())
         Catch ex As Exception
             Throw ex
         Finally
-            fs.Close()
+            ms.Close()
         End Try
     End Sub
 
@@ -373,7 +375,7 @@ Public Class NSUtils
         ' 送るデータを作成する(バイナリデータへ)
         Dim postData As String = ""
         For Each key As String In params.Keys
-            postData += String.Format("{0}={1}&", key, params(key))
+            postData += String.Format("{0}={1}&", System.Web.HttpUtility.UrlEncode(key, enc), System.Web.HttpUtility.UrlEncode(CStr(params(key)), enc))
         Next
         Dim data As Byte() = System.Text.Encoding.ASCII.GetBytes(postData)
 
@@ -389,9 +391,9 @@ Public Class NSUtils
             req.Timeout = timeout
 
             ' ポスト送信データ書き込みストリームを取得
-            Dim stW As IO.Stream = req.GetRequestStream()
-            stW.Write(data, 0, data.Length)
-            stW.Close()
+            Using stW As IO.Stream = req.GetRequestStream()
+                stW.Write(data, 0, data.Length)
+            End Using
 
             ' レスポンス処理
             Dim res As System.Net.WebResponse = req.GetResponse()

@@ -72,6 +72,7 @@ Public Class NSValueTable
     End Sub
 
     Public Sub SetColNames(ByVal colNames() As String)
+        Me.ColumnNames = New List(Of String)
         For Each s As String In colNames
             Me.ColumnNames.Add(s)
         Next
@@ -150,7 +151,7 @@ Public Class NSValueTable
     Public Function GetValueAsString(ByVal index As Integer, ByVal colName As String) As String
         Return Me.Rows(index).GetString(colName)
     End Function
-    Public Function GetValueAsInteger(ByVal index As Integer, ByVal colName As String) As String
+    Public Function GetValueAsInteger(ByVal index As Integer, ByVal colName As String) As Integer
         Return Me.Rows(index).GetInteger(colName)
     End Function
 
