@@ -19,10 +19,12 @@ Public Class NSRichMessageBox
         Dim msgString As String = message.ToString()
         If TypeOf message Is List(Of String) Then
             Dim builder As New Text.StringBuilder()
+            Dim first As Boolean = True
             For Each str As String In DirectCast(message, List(Of String))
-                If builder.Length > 0 Then
+                If Not first Then
                     builder.Append(", ")
                 End If
+                first = False
                 builder.Append(str)
             Next
             builder.Insert(0, "{")
