@@ -10,8 +10,8 @@ test:
 
 run:
 	$(MAKE) -C stubs
-	dotnet build 001_telvaTo/src/telvaTo.vbproj
-	if [ -n "$$DISPLAY" ]; then mono 001_telvaTo/src/bin/Debug/net48/telvaTo.exe; \
-	else $(XVFB) 'openbox & sleep 1; mono 001_telvaTo/src/bin/Debug/net48/telvaTo.exe'; fi
+	dotnet build telvaTo/src/telvaTo.vbproj
+	if [ -n "$$DISPLAY" ]; then mono telvaTo/src/bin/Debug/net48/telvaTo.exe; \
+	else $(XVFB) 'openbox & sleep 1; mono telvaTo/src/bin/Debug/net48/telvaTo.exe'; fi
 
 .PHONY: test run
