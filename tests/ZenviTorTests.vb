@@ -11,13 +11,13 @@ Public Class ZenviTorTests
     End Function
 
     <Fact>
-    Public Sub IsMatchPatternAndRegexRplace()
+    Public Sub IsMatchPatternAndRegexReplace()
         Assert.True(NSUtils.IsMatchPattern("abc123", NSUtils.PATTERN_AlphaNum))
         Assert.False(NSUtils.IsMatchPattern("abc-123", NSUtils.PATTERN_AlphaNum))
         Assert.False(NSUtils.IsMatchPattern("ABC", "^abc$"))
-        Assert.Equal("I am cat.", NSUtils.RegexRplace("I am <B class=""x>"">cat</b>.", NSUtils.PATTERN_HTML_TAG, ""))
-        Assert.Equal("dog dog", NSUtils.RegexRplace("Cat cat", "cat", "dog"))
-        Assert.Equal("[x]", NSUtils.RegexRplace("[a" & vbLf & "b]", "a.b", "x"))
+        Assert.Equal("I am cat.", NSUtils.RegexReplace("I am <B class=""x>"">cat</b>.", NSUtils.PATTERN_HTML_TAG, ""))
+        Assert.Equal("dog dog", NSUtils.RegexReplace("Cat cat", "cat", "dog"))
+        Assert.Equal("[x]", NSUtils.RegexReplace("[a" & vbLf & "b]", "a.b", "x"))
     End Sub
 
     <Fact>

@@ -1,15 +1,15 @@
 Namespace zenviTor
 Public Class NSRichMessageBox
-    Implements NSCanDislay
+    Implements NSCanDisplay
     Public Shared Sub Test()
         Dim d As New NSRichMessageBox()
         d.TreeViewMode()
         d.ShowDialog()
         d.Dispose()
     End Sub
-    ':↓↓NSCanDislay Interface↓↓:
-#Region "NSCanDislay Interface"
-    Public Sub DisplayMessage(ByVal message As String) Implements NSCanDislay.DisplayMessage
+    ':↓↓NSCanDisplay Interface↓↓:
+#Region "NSCanDisplay Interface"
+    Public Sub DisplayMessage(ByVal message As String) Implements NSCanDisplay.DisplayMessage
         Me.TextBoxMessage.Text = message
         Me.TextBoxMessage.Update()
     End Sub

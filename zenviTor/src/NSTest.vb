@@ -16,9 +16,9 @@ Public Class NSTest
         assert(True, NSUtils.IsMatchPattern("テストABC123文字列zzz", "テストABC123文字列"))
         assert(False, NSUtils.IsMatchPattern("aaaテストABC123文字列zzz", "^テストABC123文字列$"))
         ''正規表現置換
-        assert("I am cat.", NSUtils.RegexRplace("I am <b>cat</b>.", "<(" & Chr(34) & "[^" & Chr(34) & "]*" & Chr(34) & "|'[^']*'|[^'" & Chr(34) & ">])*>", ""))
-        assert("JOHN SMITH", NSUtils.RegexRplace("147:JOHN SMITH", "^[0-9]+:", ""))
-        assert("abc147:JOHN SMITH", NSUtils.RegexRplace("abc147:JOHN SMITH", "^[0-9]+:", ""))
+        assert("I am cat.", NSUtils.RegexReplace("I am <b>cat</b>.", "<(" & Chr(34) & "[^" & Chr(34) & "]*" & Chr(34) & "|'[^']*'|[^'" & Chr(34) & ">])*>", ""))
+        assert("JOHN SMITH", NSUtils.RegexReplace("147:JOHN SMITH", "^[0-9]+:", ""))
+        assert("abc147:JOHN SMITH", NSUtils.RegexReplace("abc147:JOHN SMITH", "^[0-9]+:", ""))
 
 
         ''文字の取り出し

@@ -47,7 +47,7 @@ Public Class NSUtils
     '---------------------------------------------------------------------------------------------------------------
     ' 置換関数 正規表現で指定した文字列に一致する箇所を全て置換する
     '---------------------------------------------------------------------------------------------------------------
-    Public Shared Function RegexRplace(text As String, pattern As String, replacement As String) As String
+    Public Shared Function RegexReplace(text As String, pattern As String, replacement As String) As String
 
         Dim ary As New List(Of String)
         Dim reg As New Regex(pattern, RegexOptions.IgnoreCase Or RegexOptions.Singleline)
@@ -67,7 +67,7 @@ Public Class NSUtils
     End Function
 
     Public Shared Function PickoutTexts(text As String, pattern As String) As List(Of String)
-        NSSw.s("PickoutTexts")
+        NSSw.Start("PickoutTexts")
         Dim ret As New List(Of String)
 
         Dim reg As New Regex(pattern, RegexOptions.IgnoreCase Or RegexOptions.Singleline)
@@ -76,7 +76,7 @@ Public Class NSUtils
             ret.Add(mat.Groups(1).Value)
         Next
 
-        NSSw.p("PickoutTexts")
+        NSSw.Pause("PickoutTexts")
         Return ret
     End Function
 
@@ -181,7 +181,7 @@ Public Class NSUtils
     ' 指定したパスにテキスト書き込みをする
     Public Shared Sub WriteText(path As String, text As String, enc As System.Text.Encoding)
 
-        NSSw.s("WriteText")
+        NSSw.Start("WriteText")
         Dim sw As StreamWriter = Nothing
         Try
             sw = New StreamWriter(path, False, enc)
@@ -193,7 +193,7 @@ Public Class NSUtils
                 sw.Close()
             End If
         End Try
-        NSSw.p("WriteText")
+        NSSw.Pause("WriteText")
 
     End Sub
 
@@ -531,7 +531,7 @@ Public Class NSSw
     Friend Shared starttime As DateTime = DateTime.Now
     Friend Shared current As String = "other"
 
-    Public Shared Sub f()
+    Public Shared Sub PrintAll()
         If True Then Exit Sub '　一括表示は無効にする
         For Each o As Object In getInstance().groups.KeySet()
             Dim w As sw = getInstance().groups.GetObject(o)
@@ -541,18 +541,18 @@ Public Class NSSw
     End Sub
 
 
-    Public Shared Sub s(key As String)
+    Public Shared Sub Start(key As String)
         If True Then Exit Sub '　一括表示は無効にする
         If Not key.StartsWith(prefix) Then
             Exit Sub
         End If
-        p(current)
+        Pause(current)
 
         starttime = DateTime.Now
         current = key
     End Sub
 
-    Public Shared Sub p(key As String)
+    Public Shared Sub Pause(key As String)
         If True Then Exit Sub '　一括表示は無効にする
         If Not key.StartsWith(prefix) Then
             Exit Sub

@@ -251,7 +251,7 @@ Public Class NSValueTable
                 sbR.Append("|")
                 sbR.Append(ControlChars.NewLine)
             Next
-            Me.aAppendHrForDebug(sbR, colWidths)
+            Me.AppendHrForDebug(sbR, colWidths)
             sbR.Append(ControlChars.NewLine)
             Return sbR.ToString()
         End Function
@@ -266,7 +266,7 @@ Public Class NSValueTable
 
 
         Private Sub AppendHeaderForDebug(ByRef sbR As StringBuilder, ByVal colWidths As NSMap)
-            Me.aAppendHrForDebug(sbR, colWidths)
+            Me.AppendHrForDebug(sbR, colWidths)
             sbR.Append(ControlChars.NewLine)
             sbR.Append("|No.|")
             Dim s As String
@@ -278,7 +278,7 @@ Public Class NSValueTable
                 sbR.Append("|")
             Next
             sbR.Append(ControlChars.NewLine)
-            Me.aAppendHrForDebug(sbR, colWidths)
+            Me.AppendHrForDebug(sbR, colWidths)
             sbR.Append(ControlChars.NewLine)
         End Sub
 
@@ -290,7 +290,7 @@ Public Class NSValueTable
             Next
         End Sub
 
-        Private Sub aAppendHrForDebug(ByRef sbR As StringBuilder, ByVal colWidths As NSMap)
+        Private Sub AppendHrForDebug(ByRef sbR As StringBuilder, ByVal colWidths As NSMap)
             sbR.Append("+---+")
             Dim colWidth As Integer
             For i As Integer = 0 To Me._colNames.Count - 1

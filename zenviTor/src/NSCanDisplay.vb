@@ -1,5 +1,5 @@
 Namespace zenviTor
-Public Interface NSCanDislay
+Public Interface NSCanDisplay
     Sub DisplayMessage(message As String) '表示するテキストをステータスバーに表示する
 End Interface
 End Namespace
