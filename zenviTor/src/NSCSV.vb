@@ -26,10 +26,10 @@ Public Class NSCSV
 
     Private Shared Function Execute(ByVal csvText As String) As List(Of List(Of String))
 
-        csvText = csvText.Trim(vbNewLine.ToCharArray())
+        csvText = csvText.Trim(LINE_SEPARATOR.ToCharArray())
 
-        Dim list As New List(Of List(Of String))
-        Dim list2 As New List(Of String)
+        Dim rows As New List(Of List(Of String))
+        Dim row As New List(Of String)
         Dim sb As New StringBuilder
 
         ' csv1文字目から最終文字目までの単位でかんがえていく。
@@ -58,7 +58,7 @@ Public Class NSCSV
                 End If
             ElseIf s.Equals("""""") Then
                 If inDoubleQuotes Then
-                    sb.Append("""")
+                    sb.Append(DOUBLEQUOTES)
                 Else
                     Throw New Exception("不正な分岐")
                 End If
@@ -66,34 +66,34 @@ Public Class NSCSV
                 If inDoubleQuotes Then
                     sb.Append(",")
                 Else
-                    list2.Add(sb.ToString())
+                    row.Add(sb.ToString())
                     sb = New StringBuilder()
                 End If
             ElseIf s.Equals(LINE_SEPARATOR) Then
                 If inDoubleQuotes Then
                     sb.Append(LINE_SEPARATOR)
                 Else
-                    list2.Add(sb.ToString())
+                    row.Add(sb.ToString())
                     sb = New StringBuilder()
 
-                    list.Add(list2)
-                    list2 = New List(Of String)
+                    rows.Add(row)
+                    row = New List(Of String)
                 End If
             Else
                 sb.Append(s)
             End If
             i = i + (s.Length - 1)
         Next
-        If sb.Length > 0 OrElse list2.Count > 0 Then
-            list2.Add(sb.ToString())
-            list.Add(list2)
+        If sb.Length > 0 OrElse row.Count > 0 Then
+            row.Add(sb.ToString())
+            rows.Add(row)
         End If
 
         If inDoubleQuotes Then
             Throw New IllegalFormatException("ダブルクォートの数が不正です。")
         End If
 
-        Return list
+        Return rows
 
     End Function
 

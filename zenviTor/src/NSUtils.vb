@@ -49,7 +49,6 @@ Public Class NSUtils
     '---------------------------------------------------------------------------------------------------------------
     Public Shared Function RegexReplace(text As String, pattern As String, replacement As String) As String
 
-        Dim ary As New List(Of String)
         Dim reg As New Regex(pattern, RegexOptions.IgnoreCase Or RegexOptions.Singleline)
         Return reg.Replace(text, replacement)
 
@@ -150,8 +149,7 @@ Public Class NSUtils
         Dim first As String = str.Substring(0, index)
         Dim second As String = str.Substring(index + delimiter.Length, str.Length - index - delimiter.Length)
 
-        Dim ary As String() = {first, second}
-        Separate = ary
+        Return {first, second}
     End Function
 
     '===============================================================================================================
@@ -324,7 +322,7 @@ Public Class NSUtils
         Dim fs As New FileStream(filePath, FileMode.Open)
         Try
             Dim xmlS As New XmlSerializer(objType)
-            Return DirectCast(xmlS.Deserialize(fs), Object)
+            Return xmlS.Deserialize(fs)
         Catch ex As Exception
             Throw ex
         Finally

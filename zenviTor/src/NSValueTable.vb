@@ -103,7 +103,7 @@ Public Class NSValueTable
         End If
 
         Dim map As New NSMap
-        Dim index As String = 0
+        Dim index As Integer = 0
         For Each colName As String In Me.ColumnNames
             map.Put(colName, values(index))
             index += 1
@@ -185,10 +185,7 @@ Public Class NSValueTable
 
 #Region "表示"
     Public Overrides Function ToString() As String
-        Dim sbR As New StringBuilder
-        Dim ts As New ToStringSupport(Me)
-        sbR.Append(ts.GetDebugString())
-        Return sbR.ToString()
+        Return New ToStringSupport(Me).GetDebugString()
     End Function
 
     ''' <summary>
@@ -231,7 +228,7 @@ Public Class NSValueTable
                 For Each colName2 In Me._colNames
                     value = Me._vt.GetValue(i, colName2)
                     width1 = Me.GetWidthForDebug(value)
-                    width2 = colWidths.GetString(colName2)
+                    width2 = colWidths.GetInteger(colName2)
                     colWidths.Put(colName2, Math.Max(width1, width2))
                 Next
             Next
@@ -242,9 +239,9 @@ Public Class NSValueTable
                 End If
                 sbR.Append("|")
                 Me.AppendPadForDebug(sbR, "" & i, 3)
-                Dim colWidth As String
+                Dim colWidth As Integer
                 For Each colName2 In Me._colNames
-                    colWidth = colWidths.GetString(colName2)
+                    colWidth = colWidths.GetInteger(colName2)
                     sbR.Append("|")
                     Me.AppendPadForDebug(sbR, Me._vt.GetValue(i, colName2), colWidth)
                 Next
@@ -257,11 +254,8 @@ Public Class NSValueTable
         End Function
 
         Private Function GetWidthForDebug(ByVal value As Object) As Integer
-            value = Me.ConvertStringForDebug(value)
             Dim s As String = Me.ConvertStringForDebug(value)
-            Dim ret As Integer
-            ret = System.Text.Encoding.GetEncoding("Shift_JIS").GetByteCount(s)
-            Return ret
+            Return System.Text.Encoding.GetEncoding("Shift_JIS").GetByteCount(s)
         End Function
 
 
@@ -310,7 +304,7 @@ Public Class NSValueTable
                 If (s.Length = 0) Then
                     Return "<empty>"
                 Else
-                    Return s.ToString()
+                    Return s
                 End If
             End If
         End Function
