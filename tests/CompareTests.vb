@@ -121,7 +121,7 @@ Public Class CompareTests
             WaitUntil(Function() Ui(Function() f.ContextMenuStripCellEdit.Visible))
             UiDo(Sub()
                      f.DGVA.Rows(0).Selected = True
-                     f.ToolStripMenuItemDeleteDumyRows.PerformClick()
+                     f.ToolStripMenuItemDeleteDummyRows.PerformClick()
                  End Sub)
             Assert.Equal("$No Data$", cell(f.DGVA, 0, 0))
         Finally

@@ -17,10 +17,10 @@ Public Class WinApiTests
         Dim ev(2) As ATCmdRunner.MOEVENTS
         ev(0).mx = CInt(p.X * 65535 / Screen.PrimaryScreen.Bounds.Width)
         ev(0).my = CInt(p.Y * 65535 / Screen.PrimaryScreen.Bounds.Height)
-        ev(0).mFrg = ATCmdRunner.MOUSE_MOVED Or ATCmdRunner.MOUSEEVENTF_ABSOLUTE
-        ev(1).mFrg = down
-        ev(2).mFrg = up
-        ATWinAPIUtils.SedMouseInput(ev)
+        ev(0).mFlags = ATCmdRunner.MOUSEEVENTF_MOVE Or ATCmdRunner.MOUSEEVENTF_ABSOLUTE
+        ev(1).mFlags = down
+        ev(2).mFlags = up
+        ATWinAPIUtils.SendMouseInput(ev)
     End Sub
 
     <Fact>

@@ -49,9 +49,9 @@ Public Class ATCheckDigit
     Private Shared Function getCheckDigit(e_MOD As E_MOD, bunkatsu As Boolean, ByVal value As String, x As Integer, y As Integer, Optional weightType As Boolean = False) As String
         ' Keeps the unreversed input for the result. The reversal makes weights count from the
         ' rightmost digit.
-        Dim A = value
+        Dim original = value
         value = reverse(value)
-        Dim sb As String
+        Dim chkdgtStr As String
         Dim sum As Integer = 0
         For i As Integer = 0 To value.Length - 1
             Dim weight As Integer = 0
@@ -108,11 +108,11 @@ Public Class ATCheckDigit
                 Throw New Exception("条件分岐不正")
         End Select
 
-        sb = chkdgt
-        If sb.Length <> 1 Then
+        chkdgtStr = chkdgt
+        If chkdgtStr.Length <> 1 Then
             Throw New Exception("チェックデジットが1ケタでない。")
         End If
-        Return A & sb
+        Return original & chkdgtStr
     End Function
 
     Private Shared Function reverse(str As String) As String

@@ -38,7 +38,7 @@ Public Class ATCmdRunner
         ElseIf "msg".Equals(cmd.ToLower) OrElse "ms".Equals(cmd.ToLower) Then
             ' In auto mode the text goes to MsgInfoTop instead of the dialog. In the dialog,
             ' Cancel stops the script.
-            If formOnlyDG.mode_aout Then
+            If formOnlyDG.mode_auto Then
                 ATUtils.MsgInfoTop("[MSGコマンドによる出力]" + param)
             Else
                 Dim msg = New ATDialogMsg()
@@ -217,7 +217,7 @@ Public Class ATCmdRunner
     End Sub
 
     ''' <summary>
-    ''' Fields are laid out in declaration order for SedMouseInput. The flag values below are those
+    ''' Fields are laid out in declaration order for SendMouseInput. The flag values below are those
     ''' of the Win32 MOUSEEVENTF constants.
     ''' </summary>
     <System.Runtime.InteropServices.StructLayout(System.Runtime.InteropServices.LayoutKind.Sequential, CharSet:=System.Runtime.InteropServices.CharSet.Auto)>
@@ -225,9 +225,9 @@ Public Class ATCmdRunner
         Dim mx As Integer
         Dim my As Integer
 
-        Dim mFrg As Integer
+        Dim mFlags As Integer
     End Structure
-    Friend Const MOUSE_MOVED As Integer = &H1
+    Friend Const MOUSEEVENTF_MOVE As Integer = &H1
     Friend Const MOUSEEVENTF_ABSOLUTE As Integer = &H8000
     Friend Const MOUSEEVENTF_XDOWN As Integer = &H100
     Friend Const MOUSEEVENTF_XUP As Integer = &H200
@@ -246,9 +246,9 @@ Public Class ATCmdRunner
 
         ' Only unsigned digits in "{x, y}" are accepted, so negative coordinates are rejected.
         If zenviTor.NSUtils.IsMatchPattern(param, "\s*{\s*([0-9]+)\s*,\s*([0-9]+)\s*}\s*") Then
-            Dim mungDic = zenviTor.NSUtils.PickoutGroup(param, "\s*{\s*([0-9]+)\s*,\s*([0-9]+)\s*}\s*")
-            ss_x = mungDic.GetString("1")
-            ss_y = mungDic.GetString("2")
+            Dim posDic = zenviTor.NSUtils.PickoutGroup(param, "\s*{\s*([0-9]+)\s*,\s*([0-9]+)\s*}\s*")
+            ss_x = posDic.GetString("1")
+            ss_y = posDic.GetString("2")
             If IsNumeric(ss_x) AndAlso IsNumeric(ss_y) Then
                 inputOK = True
                 dstPos.X = CInt(Val(ss_x))
@@ -273,21 +273,21 @@ Public Class ATCmdRunner
         With meup(0)
             .mx = dstPos.X
             .my = dstPos.Y
-            .mFrg = MOUSE_MOVED Or MOUSEEVENTF_ABSOLUTE
+            .mFlags = MOUSEEVENTF_MOVE Or MOUSEEVENTF_ABSOLUTE
         End With
         With meup(1) '左クリック
-            .mFrg = MOUSEEVENTF_LEFTDOWN
+            .mFlags = MOUSEEVENTF_LEFTDOWN
         End With
         With meup(2)
-            .mFrg = MOUSEEVENTF_LEFTUP
+            .mFlags = MOUSEEVENTF_LEFTUP
         End With
         With meup(3)
             .mx = srcPos.X
             .my = srcPos.Y
-            .mFrg = MOUSE_MOVED Or MOUSEEVENTF_ABSOLUTE
+            .mFlags = MOUSEEVENTF_MOVE Or MOUSEEVENTF_ABSOLUTE
         End With
 
-        ATWinAPIUtils.SedMouseInput(meup)
+        ATWinAPIUtils.SendMouseInput(meup)
     End Sub
 
     ''' <summary>

@@ -30,7 +30,7 @@ Partial Class ATCsvDfForm
         Me.DGVA = New System.Windows.Forms.DataGridView()
         Me.ContextMenuStripCellEdit = New System.Windows.Forms.ContextMenuStrip(Me.components)
         Me.ToolStripMenuItemAddDummyRows = New System.Windows.Forms.ToolStripMenuItem()
-        Me.ToolStripMenuItemDeleteDumyRows = New System.Windows.Forms.ToolStripMenuItem()
+        Me.ToolStripMenuItemDeleteDummyRows = New System.Windows.Forms.ToolStripMenuItem()
         Me.DGVB = New System.Windows.Forms.DataGridView()
         Me.DGVMerge = New System.Windows.Forms.DataGridView()
         Me.ButtonSwitchMode = New System.Windows.Forms.Button()
@@ -99,7 +99,7 @@ Partial Class ATCsvDfForm
         '
         'ContextMenuStripCellEdit
         '
-        Me.ContextMenuStripCellEdit.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripMenuItemAddDummyRows, Me.ToolStripMenuItemDeleteDumyRows})
+        Me.ContextMenuStripCellEdit.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripMenuItemAddDummyRows, Me.ToolStripMenuItemDeleteDummyRows})
         Me.ContextMenuStripCellEdit.Name = "ContextMenuStripCellEdit"
         Me.ContextMenuStripCellEdit.Size = New System.Drawing.Size(153, 70)
         '
@@ -109,11 +109,11 @@ Partial Class ATCsvDfForm
         Me.ToolStripMenuItemAddDummyRows.Size = New System.Drawing.Size(152, 22)
         Me.ToolStripMenuItemAddDummyRows.Text = "ダミー行挿入"
         '
-        'ToolStripMenuItemDeleteDumyRows
+        'ToolStripMenuItemDeleteDummyRows
         '
-        Me.ToolStripMenuItemDeleteDumyRows.Name = "ToolStripMenuItemDeleteDumyRows"
-        Me.ToolStripMenuItemDeleteDumyRows.Size = New System.Drawing.Size(152, 22)
-        Me.ToolStripMenuItemDeleteDumyRows.Text = "ダミー行削除"
+        Me.ToolStripMenuItemDeleteDummyRows.Name = "ToolStripMenuItemDeleteDummyRows"
+        Me.ToolStripMenuItemDeleteDummyRows.Size = New System.Drawing.Size(152, 22)
+        Me.ToolStripMenuItemDeleteDummyRows.Text = "ダミー行削除"
         '
         'DGVB
         '
@@ -186,5 +186,5 @@ Partial Class ATCsvDfForm
     Friend WithEvents ButtonSwitchMode As System.Windows.Forms.Button
     Friend WithEvents ContextMenuStripCellEdit As System.Windows.Forms.ContextMenuStrip
     Friend WithEvents ToolStripMenuItemAddDummyRows As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ToolStripMenuItemDeleteDumyRows As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItemDeleteDummyRows As System.Windows.Forms.ToolStripMenuItem
 End Class

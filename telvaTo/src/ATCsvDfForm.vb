@@ -21,16 +21,16 @@ Public Class ATCsvDfForm
     ''' <summary>
     ''' コンストラクタ
     ''' </summary>
-    Public Sub New(p1 As String, p2 As String)
+    Public Sub New(filePathA As String, filePathB As String)
         ' この呼び出しは、Windows フォーム デザイナで必要です。
         InitializeComponent()
         ' Load keeps these paths; the remembered ones fill only empty boxes.
-        SetPath(p1, p2)
+        SetPath(filePathA, filePathB)
 
     End Sub
 
     ''' <summary>ロードイベント</summary> 
-    Private Sub FormDfCSV_Load(sender As Object, e As System.EventArgs) Handles Me.Load
+    Private Sub ATCsvDfForm_Load(sender As Object, e As System.EventArgs) Handles Me.Load
         Dim filePathA As String = ATConfig.getInstance.DfCSVfileA
         Dim filePathB As String = ATConfig.getInstance.DfCSVfileB
 
@@ -62,34 +62,34 @@ Public Class ATCsvDfForm
     End Sub
 
 
-#Region "ReculicateDGV"
+#Region "DragDropDGV"
 
     ''' <summary>DGVドラッグイベント</summary> 
     Private Sub DGVA_DragEnter(sender As Object, e As System.Windows.Forms.DragEventArgs) Handles DGVA.DragEnter
         ' Dropping a file on a grid behaves the same as dropping it on the matching text box.
-        Call Me.TextBoxDirA_DragEnter(sender, e)
+        Call Me.TextBoxCsvA_DragEnter(sender, e)
     End Sub
 
     ''' <summary>DGVドラッグドロップイベント</summary> 
     Private Sub DGVA_DragDrop(sender As Object, e As System.Windows.Forms.DragEventArgs) Handles DGVA.DragDrop
-        Call Me.TextBoxDirA_DragDrop(sender, e)
+        Call Me.TextBoxCsvA_DragDrop(sender, e)
     End Sub
 
     ''' <summary>DGVドラッグイベント</summary> 
     Private Sub DGVB_DragEnter(sender As Object, e As System.Windows.Forms.DragEventArgs) Handles DGVB.DragEnter
-        Call Me.TextBoxDirB_DragEnter(sender, e)
+        Call Me.TextBoxCsvB_DragEnter(sender, e)
     End Sub
     ''' <summary>DGVドラッグドロップイベント</summary> 
     Private Sub DGVB_DragDrop(sender As Object, e As System.Windows.Forms.DragEventArgs) Handles DGVB.DragDrop
-        Call Me.TextBoxDirB_DragDrop(sender, e)
+        Call Me.TextBoxCsvB_DragDrop(sender, e)
     End Sub
 #End Region
 
 
-#Region "ReculicateFileToText"
+#Region "DragDropFileToText"
 
     ''' <summary>DirAドラッグイベント</summary> 
-    Private Sub TextBoxDirA_DragEnter(sender As Object, e As System.Windows.Forms.DragEventArgs) Handles TextBoxCsvA.DragEnter
+    Private Sub TextBoxCsvA_DragEnter(sender As Object, e As System.Windows.Forms.DragEventArgs) Handles TextBoxCsvA.DragEnter
         'コピーできる場合はカーソルを変更する
         If e.Data.GetDataPresent(DataFormats.FileDrop) Then
             ' Without a Copy effect the drop is refused and DragDrop does not fire.
@@ -98,7 +98,7 @@ Public Class ATCsvDfForm
     End Sub
 
     ''' <summary>ドラッグドロップイベント</summary> 
-    Private Sub TextBoxDirA_DragDrop(sender As Object, e As System.Windows.Forms.DragEventArgs) Handles TextBoxCsvA.DragDrop
+    Private Sub TextBoxCsvA_DragDrop(sender As Object, e As System.Windows.Forms.DragEventArgs) Handles TextBoxCsvA.DragDrop
 
         ' FileDrop data is an array of paths, and only the first dropped file is used.
         Me.TextBoxCsvA.Text = e.Data.GetData(DataFormats.FileDrop)(0)
@@ -108,7 +108,7 @@ Public Class ATCsvDfForm
     End Sub
 
     ''' <summary>DirBドラッグイベント</summary> 
-    Private Sub TextBoxDirB_DragEnter(sender As Object, e As System.Windows.Forms.DragEventArgs) Handles TextBoxCsvB.DragEnter
+    Private Sub TextBoxCsvB_DragEnter(sender As Object, e As System.Windows.Forms.DragEventArgs) Handles TextBoxCsvB.DragEnter
         'コピーできる場合はカーソルを変更する
         If e.Data.GetDataPresent(DataFormats.FileDrop) Then
             e.Effect = DragDropEffects.Copy
@@ -117,7 +117,7 @@ Public Class ATCsvDfForm
 
 
     ''' <summary>ドラッグドロップイベント</summary> 
-    Private Sub TextBoxDirB_DragDrop(sender As Object, e As System.Windows.Forms.DragEventArgs) Handles TextBoxCsvB.DragDrop
+    Private Sub TextBoxCsvB_DragDrop(sender As Object, e As System.Windows.Forms.DragEventArgs) Handles TextBoxCsvB.DragDrop
         Me.TextBoxCsvB.Text = e.Data.GetData(DataFormats.FileDrop)(0)
 
         Call Me.ResetCsvBFromText()
@@ -454,7 +454,7 @@ Public Class ATCsvDfForm
     End Sub
 
     ''' <summary>ダミー行削除イベント</summary> 
-    Private Sub ToolStripMenuItemDeleteDumyRows_Click(sender As Object, e As System.EventArgs) Handles ToolStripMenuItemDeleteDumyRows.Click
+    Private Sub ToolStripMenuItemDeleteDummyRows_Click(sender As Object, e As System.EventArgs) Handles ToolStripMenuItemDeleteDummyRows.Click
         Dim dgv As DataGridView = Me.ContextMenuStripCellEdit.SourceControl
         Dim rowFirst As Integer = -1
         Dim rowEnd As Integer = -1

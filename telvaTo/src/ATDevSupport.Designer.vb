@@ -31,7 +31,7 @@ Partial Class ATDevSupport
         Me.RadioButtonEnvA = New System.Windows.Forms.RadioButton()
         Me.Label1 = New System.Windows.Forms.Label()
         Me.Label2 = New System.Windows.Forms.Label()
-        Me.GroupBoxFillterTyp = New System.Windows.Forms.GroupBox()
+        Me.GroupBoxFilterType = New System.Windows.Forms.GroupBox()
         Me.RadioButtonSelFltOther = New System.Windows.Forms.RadioButton()
         Me.RadioButtonSelFltTime = New System.Windows.Forms.RadioButton()
         Me.Label3 = New System.Windows.Forms.Label()
@@ -41,7 +41,7 @@ Partial Class ATDevSupport
         Me.ComboBoxBackValUnit = New System.Windows.Forms.ComboBox()
         Me.ButtonPreImport = New System.Windows.Forms.Button()
         Me.GroupBoxDestRoot.SuspendLayout()
-        Me.GroupBoxFillterTyp.SuspendLayout()
+        Me.GroupBoxFilterType.SuspendLayout()
         CType(Me.NumericUpDownBackVal, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
@@ -121,18 +121,18 @@ Partial Class ATDevSupport
         Me.Label2.TabIndex = 42
         Me.Label2.Text = "抽出方法"
         '
-        'GroupBoxFillterTyp
+        'GroupBoxFilterType
         '
-        Me.GroupBoxFillterTyp.Controls.Add(Me.RadioButtonSelFltOther)
-        Me.GroupBoxFillterTyp.Controls.Add(Me.RadioButtonSelFltTime)
-        Me.GroupBoxFillterTyp.Controls.Add(Me.Label3)
-        Me.GroupBoxFillterTyp.Controls.Add(Me.Label4)
-        Me.GroupBoxFillterTyp.FlatStyle = System.Windows.Forms.FlatStyle.Flat
-        Me.GroupBoxFillterTyp.Location = New System.Drawing.Point(12, 113)
-        Me.GroupBoxFillterTyp.Name = "GroupBoxFillterTyp"
-        Me.GroupBoxFillterTyp.Size = New System.Drawing.Size(372, 56)
-        Me.GroupBoxFillterTyp.TabIndex = 41
-        Me.GroupBoxFillterTyp.TabStop = False
+        Me.GroupBoxFilterType.Controls.Add(Me.RadioButtonSelFltOther)
+        Me.GroupBoxFilterType.Controls.Add(Me.RadioButtonSelFltTime)
+        Me.GroupBoxFilterType.Controls.Add(Me.Label3)
+        Me.GroupBoxFilterType.Controls.Add(Me.Label4)
+        Me.GroupBoxFilterType.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.GroupBoxFilterType.Location = New System.Drawing.Point(12, 113)
+        Me.GroupBoxFilterType.Name = "GroupBoxFilterType"
+        Me.GroupBoxFilterType.Size = New System.Drawing.Size(372, 56)
+        Me.GroupBoxFilterType.TabIndex = 41
+        Me.GroupBoxFilterType.TabStop = False
         '
         'RadioButtonSelFltOther
         '
@@ -218,7 +218,7 @@ Partial Class ATDevSupport
         Me.Controls.Add(Me.ComboBoxBackValUnit)
         Me.Controls.Add(Me.NumericUpDownBackVal)
         Me.Controls.Add(Me.Label2)
-        Me.Controls.Add(Me.GroupBoxFillterTyp)
+        Me.Controls.Add(Me.GroupBoxFilterType)
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.TreeViewResult)
         Me.Controls.Add(Me.GroupBoxDestRoot)
@@ -227,8 +227,8 @@ Partial Class ATDevSupport
         Me.Text = "ATDevSupport"
         Me.GroupBoxDestRoot.ResumeLayout(False)
         Me.GroupBoxDestRoot.PerformLayout()
-        Me.GroupBoxFillterTyp.ResumeLayout(False)
-        Me.GroupBoxFillterTyp.PerformLayout()
+        Me.GroupBoxFilterType.ResumeLayout(False)
+        Me.GroupBoxFilterType.PerformLayout()
         CType(Me.NumericUpDownBackVal, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
         Me.PerformLayout()
@@ -240,7 +240,7 @@ Partial Class ATDevSupport
     Friend WithEvents RadioButtonEnvA As System.Windows.Forms.RadioButton
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents Label2 As System.Windows.Forms.Label
-    Friend WithEvents GroupBoxFillterTyp As System.Windows.Forms.GroupBox
+    Friend WithEvents GroupBoxFilterType As System.Windows.Forms.GroupBox
     Friend WithEvents RadioButtonSelFltOther As System.Windows.Forms.RadioButton
     Friend WithEvents RadioButtonSelFltTime As System.Windows.Forms.RadioButton
     Friend WithEvents Label3 As System.Windows.Forms.Label

@@ -29,8 +29,8 @@ Public Class ATDevSupport
     Private Class IllegalOperationException
         Inherits Exception
 
-        Sub New(p1 As String)
-            MyBase.New(p1)
+        Sub New(message As String)
+            MyBase.New(message)
         End Sub
     End Class
 
@@ -82,11 +82,11 @@ Public Class ATDevSupport
 
         NumericUpDownBackVal.Value = 1
         Dim selIdx As Integer = 0
-        Dim defauleValStr As String = TIME_UNIT_DAY
+        Dim defaultValStr As String = TIME_UNIT_DAY
         Dim idxCnt As Integer = 0
         For Each tu As String In timeUnits
             ComboBoxBackValUnit.Items.Add(tu)
-            If tu.Equals(defauleValStr) Then
+            If tu.Equals(defaultValStr) Then
                 selIdx = idxCnt
             End If
             idxCnt += 1
@@ -110,30 +110,30 @@ Public Class ATDevSupport
         Dim backDate As DateTime
         If IsTypeBackDate Then
 
-            Dim VlueUnitStr As String = CStr(ComboBoxBackValUnit.SelectedItem)
+            Dim backValUnitStr As String = CStr(ComboBoxBackValUnit.SelectedItem)
             backDate = Now()
-            Dim vlue As Decimal = NumericUpDownBackVal.Value
+            Dim backVal As Decimal = NumericUpDownBackVal.Value
 
-            If VlueUnitStr.Equals(TIME_UNIT_YEAR) Then
+            If backValUnitStr.Equals(TIME_UNIT_YEAR) Then
 
                 ' The Decimal count is negated and converted to the parameter type of each Add
                 ' method. For example, 1 with unit 日 gives now minus one day.
-                backDate = backDate.AddYears(vlue * (-1))
-            ElseIf VlueUnitStr.Equals(TIME_UNIT_MONTH) Then
+                backDate = backDate.AddYears(backVal * (-1))
+            ElseIf backValUnitStr.Equals(TIME_UNIT_MONTH) Then
 
-                backDate = backDate.AddMonths(vlue * (-1))
-            ElseIf VlueUnitStr.Equals(TIME_UNIT_DAY) Then
+                backDate = backDate.AddMonths(backVal * (-1))
+            ElseIf backValUnitStr.Equals(TIME_UNIT_DAY) Then
 
-                backDate = backDate.AddDays(vlue * (-1))
-            ElseIf VlueUnitStr.Equals(TIME_UNIT_HOUR) Then
+                backDate = backDate.AddDays(backVal * (-1))
+            ElseIf backValUnitStr.Equals(TIME_UNIT_HOUR) Then
 
-                backDate = backDate.AddHours(vlue * (-1))
-            ElseIf VlueUnitStr.Equals(TIME_UNIT_MINUTE) Then
+                backDate = backDate.AddHours(backVal * (-1))
+            ElseIf backValUnitStr.Equals(TIME_UNIT_MINUTE) Then
 
-                backDate = backDate.AddMinutes(vlue * (-1))
-            ElseIf VlueUnitStr.Equals(TIME_UNIT_SECOND) Then
+                backDate = backDate.AddMinutes(backVal * (-1))
+            ElseIf backValUnitStr.Equals(TIME_UNIT_SECOND) Then
 
-                backDate = backDate.AddSeconds(vlue * (-1))
+                backDate = backDate.AddSeconds(backVal * (-1))
             Else
 
                 Throw New Exception()

@@ -141,7 +141,7 @@ Public Class ATForm
     End Sub
 
     Private Sub ToolStripMenuItemRunSelected_Click(sender As Object, e As EventArgs) Handles ToolStripMenuItemRunSelected.Click
-        Dim sel As Integer() = _txtScrMngr.GetScriptTtextSelIdx()
+        Dim sel As Integer() = _txtScrMngr.GetScriptTextSelIdx()
         RunScript(ATUtils.SplitScript(_txtScrMngr.GetScriptText()), sel(0), sel(1))
     End Sub
 

@@ -27,7 +27,7 @@ Public Class ATFormTSWrap
         Return _aTForm.CheckBoxAutoRetry.Checked
     End Function
 
-    Public Function mode_aout() As Boolean
+    Public Function mode_auto() As Boolean
         Return _aTForm.mode_auto
     End Function
 

@@ -338,8 +338,8 @@ Public Class ATIntegrationDfForm
     ''' <remarks></remarks>
     Private Shared Function CreatePairs(ByRef notFoundError As TreeNode, ByRef aFiles As FileInfo(), ByRef bFiles As FileInfo()) As List(Of FileInfo())
         Dim pairsAB As List(Of FileInfo()) = New List(Of FileInfo())
-        Dim aFiles2 As List(Of String) = New List(Of String)
-        Dim bFiles2 As List(Of String) = New List(Of String)
+        Dim pairedANames As List(Of String) = New List(Of String)
+        Dim pairedBNames As List(Of String) = New List(Of String)
 
         ' ペアになるA側とB側を調べる
         For Each aFile As FileInfo In aFiles
@@ -349,8 +349,8 @@ Public Class ATIntegrationDfForm
                 If Not aFile.Name.Equals(bFile.Name) Then
                     Continue For
                 End If
-                aFiles2.Add(aFile.Name)
-                bFiles2.Add(bFile.Name)
+                pairedANames.Add(aFile.Name)
+                pairedBNames.Add(bFile.Name)
                 Dim pair As FileInfo() = New FileInfo() {aFile, bFile}
                 pairsAB.Add(pair)
             Next
@@ -359,25 +359,25 @@ Public Class ATIntegrationDfForm
         ' ペアにならないA側をツリーノードへ[ファイル名]で比較対象なしとしてツリーノードへ
         For Each aFile As FileInfo In aFiles
             ' Only A files whose name formed no pair are listed as unmatched.
-            If aFiles2.Contains(aFile.Name) Then
+            If pairedANames.Contains(aFile.Name) Then
                 Continue For
             End If
-            Dim keisanNode As New TreeNode("ﾌｧｲﾙ名[" & aFile.Name & "] で比較対象なし")
-            keisanNode.Nodes.Add(New TreeNode("A側のﾊﾞｲﾄ数[" & aFile.Length & "]"))
-            keisanNode.Nodes.Add(New TreeNode("B側のﾌｧｲﾙがありません。"))
-            notFoundError.Nodes.Add(keisanNode)
+            Dim unmatchedNode As New TreeNode("ﾌｧｲﾙ名[" & aFile.Name & "] で比較対象なし")
+            unmatchedNode.Nodes.Add(New TreeNode("A側のﾊﾞｲﾄ数[" & aFile.Length & "]"))
+            unmatchedNode.Nodes.Add(New TreeNode("B側のﾌｧｲﾙがありません。"))
+            notFoundError.Nodes.Add(unmatchedNode)
         Next
 
         ' ペアにならないB側をツリーノードへ[ファイル名]で比較対象なしとしてツリーノードへ
         For Each bFile As FileInfo In bFiles
             ' Only B files whose name formed no pair are listed as unmatched.
-            If bFiles2.Contains(bFile.Name) Then
+            If pairedBNames.Contains(bFile.Name) Then
                 Continue For
             End If
-            Dim keisanNode As New TreeNode("ﾌｧｲﾙ名[" & bFile.Name & "] で比較対象なし")
-            keisanNode.Nodes.Add(New TreeNode("A側のﾌｧｲﾙがありません。"))
-            keisanNode.Nodes.Add(New TreeNode("B側のﾊﾞｲﾄ数[" & bFile.Length & "]"))
-            notFoundError.Nodes.Add(keisanNode)
+            Dim unmatchedNode As New TreeNode("ﾌｧｲﾙ名[" & bFile.Name & "] で比較対象なし")
+            unmatchedNode.Nodes.Add(New TreeNode("A側のﾌｧｲﾙがありません。"))
+            unmatchedNode.Nodes.Add(New TreeNode("B側のﾊﾞｲﾄ数[" & bFile.Length & "]"))
+            notFoundError.Nodes.Add(unmatchedNode)
         Next
 
         Return pairsAB

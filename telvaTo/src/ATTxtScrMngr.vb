@@ -144,7 +144,7 @@ Public Class ATTxtScrMngr
     End Function
 
     ''' <summary>[当クラスのインターフェース]スクリプトテキスト選択範囲インデックス値</summary>
-    Friend Function GetScriptTtextSelIdx() As Integer()
+    Friend Function GetScriptTextSelIdx() As Integer()
         Dim r As Integer() = {0, 0}
         Dim headIdx As Integer = _RichTextBoxScript.SelectionStart
         ' A bare caret selects its own line.
@@ -271,11 +271,11 @@ Public Class ATTxtScrMngr
 
         Dim saveFileDialog As New SaveFileDialog
         If IO.File.Exists(GetTextBoxScriptPathText()) Then
-            Dim ren As Integer = GetTextBoxScriptPathText().LastIndexOf("\")
+            Dim lastSepIdx As Integer = GetTextBoxScriptPathText().LastIndexOf("\")
             ' The suggestion keeps the old extension. Example: a.txt becomes a.txtのコピー.txt.
-            saveFileDialog.FileName = GetTextBoxScriptPathText().Substring(ren + 1) & "のコピー.txt"
-            If ren >= 0 Then
-                saveFileDialog.InitialDirectory = GetTextBoxScriptPathText().Substring(0, ren)
+            saveFileDialog.FileName = GetTextBoxScriptPathText().Substring(lastSepIdx + 1) & "のコピー.txt"
+            If lastSepIdx >= 0 Then
+                saveFileDialog.InitialDirectory = GetTextBoxScriptPathText().Substring(0, lastSepIdx)
             End If
         Else
             saveFileDialog.FileName = "新しいスクリプト.txt"
@@ -328,7 +328,7 @@ Public Class ATTxtScrMngr
         _caretaker.init(text)
     End Sub
 
-    Dim lastUBoundOfSplitSkript As Integer
+    Dim lastUBoundOfSplitScript As Integer
     Dim lastProceedText As String
 
     Friend Sub ChangeScriptText()
@@ -346,12 +346,12 @@ Public Class ATTxtScrMngr
         If (thisText.Equals(lastProceedText)) Then
             Exit Sub
         End If
-        Dim currentUBoundOfSplitSkript As Integer = UBound(Split(thisText, LINE_SEPARATOR_RICH))
+        Dim currentUBoundOfSplitScript As Integer = UBound(Split(thisText, LINE_SEPARATOR_RICH))
         '挿入や削除を行った時に再highlight
-        Dim ChangeLines As Boolean = Not currentUBoundOfSplitSkript.Equals(lastUBoundOfSplitSkript)
+        Dim ChangeLines As Boolean = Not currentUBoundOfSplitScript.Equals(lastUBoundOfSplitScript)
         ATScriptHighlight.Execute(_RichTextBoxScript, LINE_SEPARATOR_RICH, _TextBoxScriptPath, ChangeLines)
         lastProceedText = thisText
-        lastUBoundOfSplitSkript = currentUBoundOfSplitSkript
+        lastUBoundOfSplitScript = currentUBoundOfSplitScript
 
         If _caretaker.Undoing Then
             _caretaker.Undoing = False
@@ -383,15 +383,15 @@ Public Class ATTxtScrMngr
             '2.選択範囲を含む場合
             ' 選択                                                   | 選択内カーソル  |     '          | #          | Enter
             ' [l...t][i]ghlighter parses [l...t][i]ghlighted script. | [l...t]highli[g | hter parses, l | ...t]highli[ | [i]ghlight | ed script.
-            Dim isAbleigned As Boolean
+            Dim isInSelection As Boolean
             ' selEnd is exclusive, but a bare caret still marks its own line. The list stays
             ' ascending with no duplicates.
             If (idx = selStart OrElse (idx > selStart AndAlso idx < selEnd)) Then
-                isAbleigned = True
+                isInSelection = True
             Else
-                isAbleigned = False
+                isInSelection = False
             End If
-            If (isAbleigned) Then
+            If (isInSelection) Then
                 If (selectedLineIdxList.Count = 0) Then
                     selectedLineIdxList.Add(lineIdx)
                 Else

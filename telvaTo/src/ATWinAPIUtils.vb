@@ -85,13 +85,13 @@ Public Class ATWinAPIUtils
     End Sub
 
     ''' <summary>マウスイベントを順に送る。</summary>
-    Friend Shared Sub SedMouseInput(events() As ATCmdRunner.MOEVENTS)
+    Friend Shared Sub SendMouseInput(events() As ATCmdRunner.MOEVENTS)
         Dim inputs(events.Length - 1) As INPUT
         For i As Integer = 0 To events.Length - 1
             inputs(i).type = INPUT_MOUSE
             inputs(i).mi.dx = events(i).mx
             inputs(i).mi.dy = events(i).my
-            inputs(i).mi.dwFlags = events(i).mFrg
+            inputs(i).mi.dwFlags = events(i).mFlags
         Next
         SendInput(inputs.Length, inputs, Marshal.SizeOf(GetType(INPUT)))
     End Sub

@@ -10,11 +10,11 @@ Public Class FormDfCSVData
     ''' <summary>
     ''' read
     ''' </summary>
-    Public Sub New(ByVal p1 As String)
+    Public Sub New(ByVal csvText As String)
         data = New List(Of List(Of String))
 
         '読み込み
-        Dim nsc As New zenviTor.NSCSV(p1)
+        Dim nsc As New zenviTor.NSCSV(csvText)
         Dim tmprow As List(Of String)
         For Each tmprow In nsc.GetRows()
             data.Add(tmprow)
