@@ -29,7 +29,6 @@ Public Class ATCmdRunner
         param = ATUtils.ReplaceVar(param)
 
         If "stp".Equals(cmd.ToLower) OrElse "wt".Equals(cmd.ToLower) Then
-            Dim sleepTime As Integer = 0
             If Not IsNumeric(param) Then
                 Throw New Exception("wtコマンドの引数が数値になっていません。")
             End If

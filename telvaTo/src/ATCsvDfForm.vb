@@ -146,8 +146,7 @@ Public Class ATCsvDfForm
         End If
 
         If Not (String.IsNullOrWhiteSpace(Me.TextBoxCsvA.Text)) Then
-            Dim fileName As String = Me.TextBoxCsvA.Text
-            Me.Text = fileName
+            Me.Text = Me.TextBoxCsvA.Text
         End If
         ' Cleared before reading. If ReadText throws, _aCSV stays Nothing and ResetView shows the
         ' no-data marker instead.

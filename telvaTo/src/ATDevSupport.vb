@@ -145,7 +145,7 @@ Public Class ATDevSupport
             ' Setup throws if the destination root already exists. It then creates that root, so
             ' Exec's own existence check passes.
             Setup()
-            CType(TreeViewResult.Nodes, TreeNodeCollection).Clear()
+            TreeViewResult.Nodes.Clear()
 
             ' The first exception stops the loop. Files already copied for earlier units are left
             ' in the new root.
@@ -168,7 +168,7 @@ Public Class ATDevSupport
     Private Sub ButtonPreImport_Click(sender As Object, e As EventArgs) Handles ButtonPreImport.Click
         Try
             Setup()
-            CType(TreeViewResult.Nodes, TreeNodeCollection).Clear()
+            TreeViewResult.Nodes.Clear()
 
             For idx = 0 To m_workUnitIds.Count - 1
                 TreeViewResult.Nodes.Add(PreImport(m_destRoot, m_workUnitIds(idx), m_otherEnvRoot, m_workUnitPaths(idx)))
@@ -369,7 +369,7 @@ Public Class ATDevSupport
 
                 If Not IsNothing(otherResult) Then
 
-                    ' A single-file unit is keyed by its file name, the same key written at 617.
+                    ' A single-file unit is keyed by its file name, the same key its snapshot is written with.
                     Dim otherConfig As FileConfigXML.FileConfig = otherResult.GetConfig(srcFi.Name)
                     '比較対象ファイルが存在しない場合新規
                     If otherConfig Is Nothing Then
@@ -536,8 +536,7 @@ Public Class ATDevSupport
             Throw New Exception("比較対象のファイル情報が取得できません。：" & otherXmlPath)
         End If
 
-        Dim result As FileConfigXML = zenviTor.NSUtils.ReadObject(otherXmlPath, GetType(FileConfigXML))
-        Return result
+        Return zenviTor.NSUtils.ReadObject(otherXmlPath, GetType(FileConfigXML))
     End Function
 
     ''' <summary>
@@ -574,7 +573,7 @@ Public Class ATDevSupport
 
     ''' <summary>
     ''' Returns the MD5 of the file content as lowercase hex, 32 characters for the 16 bytes.
-    ''' Snapshots from both machines must use this same format for the comparison at 529 to match.
+    ''' Snapshots from both machines must use this same format for the hash comparison in Exec to match.
     ''' </summary>
     Private Shared Function GetFileHash(f As FileInfo) As String
         Dim bs As Byte() = Nothing

@@ -239,11 +239,7 @@ Public Class ATTxtScrMngr
         ElseIf DialogResult.No = dialogResult Then
             Return True
         ElseIf DialogResult.Yes = dialogResult Then
-            Dim r As Boolean = SaveCurrentScriptWithoutConfirm()
-            If r = False Then
-                Return False
-            End If
-            Return True
+            Return SaveCurrentScriptWithoutConfirm()
         End If
 
         ' Reachable only if the dialog gives something other than Yes, No or Cancel.
@@ -258,11 +254,7 @@ Public Class ATTxtScrMngr
             Return True
         End If
 
-        Dim r As Boolean = SaveCurrentScriptNewFileName()
-        If r = False Then
-            Return False
-        End If
-        Return True
+        Return SaveCurrentScriptNewFileName()
     End Function
 
     ''' <summary>新しいファイル名をつけての現在のスクリプトの保存</summary>
@@ -408,19 +400,6 @@ Public Class ATTxtScrMngr
                 lineIdx += 1
             End If
         Next
-
-        'LF単位のIndexリスト
-        Dim indexLines = New List(Of Integer)
-        Dim tmpIdx As Integer = 0
-        indexLines.Add(tmpIdx)
-        While (tmpIdx < str.Length)
-            tmpIdx = str.IndexOf(vbLf, tmpIdx + 1)
-            If tmpIdx <> -1 Then
-                indexLines.Add(tmpIdx)
-            Else
-                Exit While
-            End If
-        End While
 
         Dim splitStr As String()
         splitStr = str.Split(New Char() {vbLf})
