@@ -74,9 +74,18 @@ Public Module UiApp
         WaitUntil(Function() Not d.Visible)
     End Sub
 
-    ''' <summary>All the text of a dialog's controls, joined.</summary>
+    ''' <summary>All the text of a dialog's controls, joined. Mono's TextBox.Text now and then throws
+    ''' NullReferenceException just after the dialog shows, so the read is tried again.</summary>
     Public Function DialogText(d As Form) As String
-        Return CStr(d.Invoke(Function() String.Join("|", AllControls(d).Select(Function(c) c.Text))))
+        Dim text As String = Nothing
+        WaitUntil(Function()
+                      Try
+                          text = CStr(d.Invoke(Function() String.Join("|", AllControls(d).Select(Function(c) c.Text))))
+                      Catch ex As NullReferenceException
+                      End Try
+                      Return text IsNot Nothing
+                  End Function)
+        Return text
     End Function
 
     Public Function AllControls(c As Control) As IEnumerable(Of Control)
